@@ -1,0 +1,18 @@
+namespace SharedResources.MVVM
+{
+
+	/// <summary>
+	/// Validate returns an error message, or an empty string when the value is valid.
+	/// </summary>
+	public interface IValidableNotifyingProperty
+	{
+
+		string Name { get; set; }
+
+		#region Validation
+
+		string Validate();
+
+		#endregion
+	}
+}

@@ -1,0 +1,30 @@
+using System;
+using System.Xml.Serialization;
+using UtilsCLI;
+
+namespace SteamLayerWrap
+{
+	/// <summary>
+	/// Progress as a whole number; the publisher sends 100 on completion.
+	/// </summary>
+	public class PublisherProgressEventArgs:EventArgs
+	{
+		private int duh;
+		public PublisherProgressEventArgs(int progress)
+		{
+			this.Progress=progress;
+			
+		}
+		public int Progress
+		{
+			get
+			{
+				return duh;
+			}
+			set
+			{
+				duh = value;
+			}
+		}
+	}
+}
