@@ -1,6 +1,6 @@
 using LibCommon;
 using LibCommon.Extension_methods;
-using LibCommon.Modules.Tools;
+using static LibCommon.Modules.Tools;
 using log4net;
 using System;
 using System.IO;

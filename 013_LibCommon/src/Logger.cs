@@ -61,30 +61,30 @@ namespace LibCommon {
             };
             roller.ActivateOptions();
 
-            var console = new ColoredConsoleAppender {
+            var console = new ManagedColoredConsoleAppender {
                 Layout = consolePatternLayout
             };
 
-            console.AddMapping(new ColoredConsoleAppender.LevelColors {
+            console.AddMapping(new ManagedColoredConsoleAppender.LevelColors {
                 Level = Level.Debug,
-                ForeColor = ColoredConsoleAppender.Colors.Cyan
+                ForeColor = ConsoleColor.Cyan
             });
-            console.AddMapping(new ColoredConsoleAppender.LevelColors {
+            console.AddMapping(new ManagedColoredConsoleAppender.LevelColors {
                 Level = Level.Info,
-                ForeColor = ColoredConsoleAppender.Colors.White
+                ForeColor = ConsoleColor.White
             });
-            console.AddMapping(new ColoredConsoleAppender.LevelColors {
+            console.AddMapping(new ManagedColoredConsoleAppender.LevelColors {
                 Level = Level.Warn,
-                ForeColor = ColoredConsoleAppender.Colors.Yellow
+                ForeColor = ConsoleColor.Yellow
             });
-            console.AddMapping(new ColoredConsoleAppender.LevelColors {
+            console.AddMapping(new ManagedColoredConsoleAppender.LevelColors {
                 Level = Level.Error,
-                ForeColor = ColoredConsoleAppender.Colors.Red
+                ForeColor = ConsoleColor.Red
             });
-            console.AddMapping(new ColoredConsoleAppender.LevelColors {
+            console.AddMapping(new ManagedColoredConsoleAppender.LevelColors {
                 Level = Level.Fatal,
-                ForeColor = ColoredConsoleAppender.Colors.White,
-                BackColor = ColoredConsoleAppender.Colors.Red
+                ForeColor = ConsoleColor.White,
+                BackColor = ConsoleColor.Red
             });
             console.ActivateOptions();
 

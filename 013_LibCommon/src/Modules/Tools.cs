@@ -31,12 +31,11 @@ namespace LibCommon.Modules {
                 _log.WarnFormat("Non existing exe: {0}", fileName);
             }
 
-            // Without shell execute, the working directory is not used to find the exe, so
-            // redirected runs get the full path. The runas verb only takes effect through the
-            // shell.
+            // The working directory is not used to find the exe, so a bare name gets the full
+            // path. The runas verb only takes effect through the shell.
             var startInfo = new ProcessStartInfo {
                 Verb = (elevation) ? "runas" : "",
-                FileName = File.Exists(fileName) ? fileName : redirectStdOut ? workingDir + "\\" + fileName : fileName,
+                FileName = File.Exists(fileName) ? fileName : workingDir + "\\" + fileName,
                 WorkingDirectory = workingDir,
                 Arguments = string.Join(" ", args),
                 RedirectStandardOutput = redirectStdOut,

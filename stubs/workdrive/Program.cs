@@ -1,0 +1,17 @@
+// Stand-in for the suite's work drive tool (workdrive.exe), which mounts the project drive and installs the
+// 3D viewer into it on Windows. Here it records each command it is given in workdrive.log beside it and
+// answers as the callers expect: 0 for a command it knows, 1 for any other.
+using System;
+using System.IO;
+using System.Linq;
+
+static class Program {
+    static readonly string[] Commands = { "/installBuldozer", "/uninstallBuldozer", "/mount", "/dismount", "/extract", "/linkFolders" };
+
+    static int Main(string[] args) {
+        var line = string.Join(" ", args);
+        Console.WriteLine("workdrive " + line);
+        File.AppendAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "workdrive.log"), line + Environment.NewLine);
+        return args.Any(a => Commands.Contains(a, StringComparer.OrdinalIgnoreCase)) ? 0 : 1;
+    }
+}
