@@ -12,6 +12,10 @@ namespace SharedResources
 		public string VisualCRuntime2012_X86_Version { get; private set; }
 		public bool IsVisualCRuntime2012_X86_IsDevDiv { get; private set; }
 
+		public bool VisualCRuntime2013_X86_Installed { get; private set; }
+		public string VisualCRuntime2013_X86_Version { get; private set; }
+		public bool IsVisualCRuntime2013_X86_IsDevDiv { get; private set; }
+
 		/// <summary>
 		/// Both runtimes must report installed; a version string may still be null.
 		/// </summary>
@@ -23,8 +27,12 @@ namespace SharedResources
 			}
 		}
 
-		public PrerequirementsStatus(bool visualCRuntime2010X86Installed, string visualCRuntime2010X86Version, bool visualCRuntime2012X86Installed, string visualCRuntime2012X86Version, bool isIsVisualCRuntime2012X86DevDiv)
+		public PrerequirementsStatus(bool visualCRuntime2010X86Installed, string visualCRuntime2010X86Version, bool visualCRuntime2012X86Installed, string visualCRuntime2012X86Version, bool isIsVisualCRuntime2012X86DevDiv,
+			bool visualCRuntime2013X86Installed = false, string visualCRuntime2013X86Version = null, bool isVisualCRuntime2013X86DevDiv = false)
 		{
+			VisualCRuntime2013_X86_Installed = visualCRuntime2013X86Installed;
+			VisualCRuntime2013_X86_Version = visualCRuntime2013X86Version;
+			IsVisualCRuntime2013_X86_IsDevDiv = isVisualCRuntime2013X86DevDiv;
 			VisualCRuntime2010_X86_Installed = visualCRuntime2010X86Installed;
 			VisualCRuntime2010_X86_Version = visualCRuntime2010X86Version;
 			VisualCRuntime2012_X86_Installed = visualCRuntime2012X86Installed;
@@ -33,9 +41,16 @@ namespace SharedResources
 		}
 	}
 
-	public static class PrerequirementsVerifier
+	public class PrerequirementsVerifier
 	{
-		public static PrerequirementsStatus DetectPrerequirements()
+		private readonly IRegistryReader _registryReader;
+
+		public PrerequirementsVerifier(IRegistryReader registryReader)
+		{
+			_registryReader = registryReader;
+		}
+
+		public PrerequirementsStatus DetectPrerequirements()
 		{
 			var VisualCRuntime2010_X86_Installed = GetDword(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\VisualStudio\10.0\VC\VCRedist\x86", "Installed") == 1;
 			var VisualCRuntime2010_X86_Version = GetString(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\VisualStudio\10.0\VC\VCRedist\x86", "Version");
@@ -53,7 +68,15 @@ namespace SharedResources
 			var VisualCRuntime2012_X86_Version = runtime2012Installed == 1 ? runtime2012Version : runtimeMinimumVersion;
 			var IsVisualCRuntime2012_X86_IsDevDiv = runtime2012Installed != 1 && runtimeMinimumInstalled == 1;
 
-			return new PrerequirementsStatus(VisualCRuntime2010_X86_Installed, VisualCRuntime2010_X86_Version, VisualCRuntime2012_X86_Installed, VisualCRuntime2012_X86_Version, IsVisualCRuntime2012_X86_IsDevDiv);
+			// The 2013 runtime is read the same way, from the 12.0 keys.
+			var runtime2013Installed = GetDword(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\VisualStudio\12.0\VC\Runtimes\x86", "Installed");
+			var runtime2013MinimumInstalled = GetDword(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\DevDiv\vc\Servicing\12.0\RuntimeMinimum", "Install");
+			var runtime2013Version = runtime2013Installed == 1
+				? GetString(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\VisualStudio\12.0\VC\Runtimes\x86", "Version")
+				: GetString(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\DevDiv\vc\Servicing\12.0\RuntimeMinimum", "Version");
+
+			return new PrerequirementsStatus(VisualCRuntime2010_X86_Installed, VisualCRuntime2010_X86_Version, VisualCRuntime2012_X86_Installed, VisualCRuntime2012_X86_Version, IsVisualCRuntime2012_X86_IsDevDiv,
+				runtime2013Installed == 1 || runtime2013MinimumInstalled == 1, runtime2013Version, runtime2013Installed != 1 && runtime2013MinimumInstalled == 1);
 		}
 
 		/// <summary>
@@ -61,11 +84,11 @@ namespace SharedResources
 		/// a DWORD fails the cast and is caught as null. None of these equals 1, so each reads as
 		/// not installed.
 		/// </summary>
-		private static int? GetDword(string key, string valueName)
+		private int? GetDword(string key, string valueName)
 		{
 			try
 			{
-				return (int?)Registry.GetValue(key, valueName, 0);
+				return (int?)_registryReader.GetValue(key, valueName, 0);
 			}
 			catch (Exception)
 			{
@@ -73,12 +96,12 @@ namespace SharedResources
 			}
 		}
 
-		private static string GetString(string key, string valueName)
+		private string GetString(string key, string valueName)
 		{
 			try
 			{
 				// Null when the key or value is missing, or when the stored value is not a string.
-				return (string)Registry.GetValue(key, valueName, null);
+				return (string)_registryReader.GetValue(key, valueName, null);
 			}
 			catch (Exception)
 			{

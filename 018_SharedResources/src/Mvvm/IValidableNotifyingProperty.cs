@@ -1,4 +1,4 @@
-namespace SharedResources.MVVM
+namespace SharedResources
 {
 
 	/// <summary>

@@ -1,6 +1,6 @@
 using System;
 
-namespace SharedResources.MVVM
+namespace SharedResources
 {
 	public sealed class NotifyingProperty<T> : IValidableNotifyingProperty
 	{

@@ -1,6 +1,6 @@
 using System;
 
-namespace SharedResources.MVVM
+namespace SharedResources
 {
 	/// <summary>
 	/// Untyped holder; Type is stored as given and never checked against Value.
