@@ -29,6 +29,12 @@ namespace SharedResources
         private ButtonBase _second;
         private ButtonBase _third;
 
+        // The default template (Themes/Generic.xaml) is found by this key.
+        static MessageBoxButtons()
+        {
+            DefaultStyleKeyProperty.OverrideMetadata(typeof(MessageBoxButtons), new FrameworkPropertyMetadata(typeof(MessageBoxButtons)));
+        }
+
         public static DependencyProperty ButtonStyleProperty =
             DependencyProperty.Register("ButtonStyle", typeof(Style), typeof(MessageBoxButtons));
 

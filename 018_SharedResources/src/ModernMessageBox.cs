@@ -29,6 +29,12 @@ namespace SharedResources
 
         private MessageBoxTemplate _template;
 
+        // The default template (Themes/Generic.xaml) is found by this key.
+        static ModernMessageBox()
+        {
+            DefaultStyleKeyProperty.OverrideMetadata(typeof(ModernMessageBox), new FrameworkPropertyMetadata(typeof(ModernMessageBox)));
+        }
+
         private ModernMessageBox(Window owner, string message, string caption, MessageBoxButton buttons,
             MessageBoxImage image)
         {

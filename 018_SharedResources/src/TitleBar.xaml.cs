@@ -64,6 +64,12 @@ namespace SharedResources
 
         #endregion
 
+        // The default template (Themes/Generic.xaml) is found by this key.
+        static TitleBar()
+        {
+            DefaultStyleKeyProperty.OverrideMetadata(typeof(TitleBar), new FrameworkPropertyMetadata(typeof(TitleBar)));
+        }
+
         public TitleBar()
         {
             // The owner is only resolved on Loaded, because Window.GetWindow needs the bar to be
