@@ -11,7 +11,9 @@ static class Program {
     static int Main(string[] args) {
         var line = string.Join(" ", args);
         Console.WriteLine("workdrive " + line);
-        File.AppendAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "workdrive.log"), line + Environment.NewLine);
+        // Started by a path with backslashes, the exe's own folder is found from its location with them mapped.
+        var folder = Path.GetDirectoryName(typeof(Program).Assembly.Location.Replace('\\', Path.DirectorySeparatorChar));
+        File.AppendAllText(Path.Combine(folder, "workdrive.log"), line + Environment.NewLine);
         return args.Any(a => Commands.Contains(a, StringComparer.OrdinalIgnoreCase)) ? 0 : 1;
     }
 }

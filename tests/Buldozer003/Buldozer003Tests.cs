@@ -1,0 +1,106 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using Tests.LibCommon013;
+using Xunit;
+
+namespace Tests.Buldozer003 {
+    /// <summary>
+    /// 003's job through its Program.Main, run from install\Patches with the install path in HKCU as the
+    /// suite's installer leaves it; a WinForms timer answers the Yes/No box.
+    /// </summary>
+    public class Buldozer003Tests : IDisposable {
+        const string ToolsKey = @"Software\Bohemia Interactive\arma 3 tools";
+        readonly LibCommon013Install install = new LibCommon013Install();
+        readonly object savedPath = Registry.CurrentUser.OpenSubKey(ToolsKey)?.GetValue("path");
+        readonly string defaultProject =
+            Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "/Arma 3 Projects";
+
+        public Buldozer003Tests() {
+            SetPath(install.Root);
+        }
+
+        /// <summary>Flushed at once: Mono writes its registry to disk late, and the program reads it afresh.</summary>
+        static void SetPath(object path) {
+            using (var key = Registry.CurrentUser.CreateSubKey(ToolsKey)) {
+                if (path == null) key.DeleteValue("path", false);
+                else key.SetValue("path", path);
+                key.Flush();
+            }
+        }
+
+        public void Dispose() {
+            SetPath(savedPath);
+            if (Directory.Exists(defaultProject)) Directory.Delete(defaultProject, true);
+            install.Dispose();
+        }
+
+        /// <summary>A project folder named in settings.ini [P_Drive], holding a 64-bit buldozer.exe.</summary>
+        string CustomProject() {
+            var project = Path.Combine(install.Root, "P");
+            Directory.CreateDirectory(project);
+            var exe = new byte[128];
+            exe[0] = (byte) 'M'; exe[1] = (byte) 'Z'; exe[60] = 64;
+            exe[64] = (byte) 'P'; exe[65] = (byte) 'E';
+            BitConverter.GetBytes((ushort) 0x8664).CopyTo(exe, 68);
+            File.WriteAllBytes(Path.Combine(project, "buldozer.exe"), exe);
+            File.WriteAllText(Path.Combine(install.Root, "settings.ini"),
+                $"[P_Drive]\r\nP_DriveUser=1\r\nP_DrivePath={project}\r\n");
+            return project;
+        }
+
+        /// <summary>Runs buldozer_x64's Main; the box, if shown, is answered with arg. Result: whether it was shown.</summary>
+        static void RunMain() {
+            var answer = (DialogResult) AppDomain.CurrentDomain.GetData("arg");
+            var shown = false;
+            using (var timer = new Timer { Interval = 100 }) {
+                timer.Tick += (s, e) => {
+                    foreach (var form in Application.OpenForms.Cast<Form>().ToList())
+                        if (form.Text == "Arma 3 Tools: Buldozer") { shown = true; form.DialogResult = answer; }
+                };
+                timer.Start();
+                AppDomain.CurrentDomain.ExecuteAssemblyByName("buldozer_x64", new string[0]);
+            }
+            AppDomain.CurrentDomain.SetData("result", shown);
+        }
+
+        string WorkdriveLog => Path.Combine(install.Root, "workdrive", "workdrive.log");
+
+        [Fact]
+        public void Yes_UninstallsThenInstallsThroughWorkdrive() {
+            var project = CustomProject();
+            Assert.True((bool) install.Run(RunMain, DialogResult.Yes));
+            Assert.Equal(new[] { "/uninstallBuldozer /y", "/installBuldozer /y" }, File.ReadAllLines(WorkdriveLog));
+            var log = install.Log("patch");
+            Assert.Contains("Project Drive source found: " + project, log);
+            Assert.Contains("Buldozer patched", log);
+        }
+
+        [Fact]
+        public void No_CancelsWithoutWorkdrive() {
+            CustomProject();
+            Assert.True((bool) install.Run(RunMain, DialogResult.No));
+            Assert.False(File.Exists(WorkdriveLog));
+            Assert.Contains("Patch canceled", install.Log("patch"));
+        }
+
+        [Fact]
+        public void ThirtyTwoBitViewerInDefaultFolder_StopsWithoutAsking() {
+            // A real 32-bit header: the program's own exe.
+            Directory.CreateDirectory(defaultProject);
+            File.Copy(Path.Combine(install.Patches, "buldozer_x64.exe"), Path.Combine(defaultProject, "buldozer.exe"));
+            Assert.False((bool) install.Run(RunMain, DialogResult.Yes));
+            Assert.False(File.Exists(WorkdriveLog));
+            Assert.Contains("Buldozer.exe is not a 64bit executable", install.Log("patch"));
+        }
+
+        [Fact]
+        public void MissingCustomAndDefaultFolder_StopsWithoutAsking() {
+            File.WriteAllText(Path.Combine(install.Root, "settings.ini"), "[P_Drive]\nP_DriveUser=1\nP_DrivePath=/nowhere\n");
+            Assert.False((bool) install.Run(RunMain, DialogResult.Yes));
+            Assert.Contains("Project Drive source not found", install.Log("patch"));
+        }
+    }
+}
