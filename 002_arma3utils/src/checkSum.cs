@@ -153,7 +153,7 @@ namespace arma3_utils
                     stream.Write("{" + Environment.NewLine);
                     // Backslashes are doubled so the path reads as an escaped string in the
                     // output.
-                    stream.Write("  \"source\", \"" + Regex.Replace(path, @"\\", @"\\") + "\"" + Environment.NewLine);
+                    stream.Write("  \"source\", \"" + Regex.Replace(path, @"\\", @"\\") + "\"," + Environment.NewLine);
                     // Seconds since the Unix epoch in UTC, cast to Int32.
                     stream.Write("  \"timestamp\", \"{0}\"", (Int32)(DateTime.UtcNow.Subtract(new DateTime(1970, 1, 1))).TotalSeconds);
 
