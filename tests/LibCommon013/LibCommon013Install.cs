@@ -15,8 +15,9 @@ namespace Tests.LibCommon013 {
         public LibCommon013Install() {
             Directory.CreateDirectory(Patches);
             Directory.CreateDirectory(Path.Combine(Root, "workdrive"));
-            foreach (var file in new[] { "buldozer_x64.exe", "LibCommon.dll", "log4net.dll", "Tests.dll" })
-                File.Copy(Path.Combine(Bin, file), Path.Combine(Patches, file));
+            foreach (var file in Directory.GetFiles(Bin, "*.dll"))
+                File.Copy(file, Path.Combine(Patches, Path.GetFileName(file)));
+            File.Copy(Path.Combine(Bin, "buldozer_x64.exe"), Path.Combine(Patches, "buldozer_x64.exe"));
             File.Copy(Path.Combine(Bin, "workdrive.exe"), Path.Combine(Root, "workdrive", "workdrive.exe"));
         }
 
