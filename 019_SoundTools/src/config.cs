@@ -4,7 +4,7 @@ using System.Linq;
 using System.Security.Principal;
 using System.Windows.Forms;
 using Microsoft.Win32;
-using LibCommon.Logger;
+using static LibCommon.Logger;
 
 namespace SoundTools
 {
@@ -37,6 +37,7 @@ namespace SoundTools
             // Extensions are stored lower-case and without the dot.
             fileTypes.Add("wss");
             fileTypes.Add("wav");
+            new Utils.param().init();
         }
 
         public static bool Check()

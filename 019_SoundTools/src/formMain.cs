@@ -1,5 +1,4 @@
 using LibCommon;
-using licenseMgr;
 using log4net;
 using Sound;
 using SoundTools.Properties;
@@ -518,7 +517,7 @@ namespace SoundTools
 
         private void formMain_Load(object sender, EventArgs e)
         {
-            if (!licenseMgr.main.isSigned(false, "default"))
+            if (!LibCommon.Modules.License.IsSigned(false, "default"))
             {
                 Logger.Log.Debug("licenseMgr.main.isSigned(): FALSE");
                 System.Windows.Forms.Application.Exit();
@@ -724,6 +723,7 @@ namespace SoundTools
             choice = MessageBox.Show(message, "Process the selection files?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
 
             if (choice == DialogResult.No) {
+                ApplicationState = appState.unchanged;
                 enableUI();
                 return;
             }
@@ -731,6 +731,7 @@ namespace SoundTools
             if (!Directory.Exists(optDestDir.Text) && optDest.Checked)
             {
                 MessageBox.Show("Cannot process the file list because the destination directory does not exist.", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1);
+                ApplicationState = appState.unchanged;
                 enableUI();
                 return;
             }
@@ -819,8 +820,9 @@ namespace SoundTools
                     process.StartInfo.Arguments = StartInfoArguments;
                     Logger.Log.DebugFormat("process.StartInfo.Arguments {0}", process.StartInfo.Arguments);
                     
+                    bool started = false;
                     try {                        
-                        process.Start();
+                        started = process.Start();
                     } catch (Exception ex)
                     {
                         Logger.Log.FatalFormat("{0}: {1}", process.StartInfo.FileName, ex.Message);
@@ -828,7 +830,7 @@ namespace SoundTools
                     }
                     // Polling with DoEvents keeps the window painting and lets a Cancel click
                     // reach btnValidate_Click while the external tool runs.
-                    while (!process.HasExited)
+                    while (started && !process.HasExited)
                     {
                         System.Windows.Forms.Application.DoEvents();
                     }

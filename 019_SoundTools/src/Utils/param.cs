@@ -13,7 +13,11 @@ namespace SoundTools.Utils
 < SUCCESS ?  >  */
 		internal bool init( )
 		{
-			return false;
+			// Creates the node that Get and Set need; an existing node is kept as it is.
+			using( RegistryKey regKey = Registry.CurrentUser.CreateSubKey( string.Format( @"{0}\{1}", @"Software\Selrovel Interactive\", "Sound Tools" ) ) )
+			{
+				return ( regKey != null );
+			}
 		}
 
 		/* 
