@@ -34,11 +34,12 @@ namespace SoundTools019
             Directory.CreateDirectory(dir);
             if (LibCommon.Logger.Log == null) LibCommon.Logger.Log = log4net.LogManager.GetLogger("SoundTools019");
             SetStatic("Program", "WorkDirectory", Path.Combine(Install, "Audio"));
-            App.GetType("SoundTools.config").GetMethod("Init").Invoke(null, new object[] { new string[0] });
+            Call(Activator.CreateInstance(App.GetType("SoundTools.Utils.param"), true), "init"); // as config.Init does at start
         }
 
         public void Dispose()
         {
+            forms.ForEach(f => f.Dispose());
             LibCommon.Logger.Log = oldLog;
             SetStatic("Program", "WorkDirectory", oldWorkDirectory);
             SetStatic("formMain", "ApplicationState", Enum.ToObject(App.GetType("SoundTools.formMain+appState"), 0));
@@ -56,9 +57,12 @@ namespace SoundTools019
         static void Handler(object o, string name, EventArgs e = null) => Call(o, name, o, e ?? EventArgs.Empty);
         static object Saved(string key) => Registry.GetValue(@"HKEY_CURRENT_USER\" + ParamNode + @"\Sound Tools", key, null);
 
-        static formMain NewForm()
+        readonly System.Collections.Generic.List<formMain> forms = new System.Collections.Generic.List<formMain>();
+
+        formMain NewForm()
         {
             var form = new formMain();
+            forms.Add(form);
             Field<RadioButton>(form, "optWAV").Checked = true;
             Assert.NotEqual(IntPtr.Zero, Table(form).Handle); // Mono's ListView keeps no selection without a handle
             return form;
@@ -338,6 +342,7 @@ namespace SoundTools019
             var oldPath = Registry.GetValue(toolsKey, "path", null);
             bool hadTelviRix = Registry.LocalMachine.OpenSubKey(@"Software\TelviRix") != null;
             Registry.SetValue(toolsKey, "path", Install);
+            Registry.CurrentUser.DeleteSubKeyTree(ParamNode, false);
             try
             {
                 Run(Path.Combine(Install, "Patches", "registry_x64.exe"));
@@ -346,6 +351,7 @@ namespace SoundTools019
                 Assert.Contains("SoundTools Started", output);
                 Assert.DoesNotContain("bad installation", output);
                 Assert.Null(Registry.GetValue(toolsKey, "license", null));
+                Assert.Equal("True", Saved("optOverride")); // the start made the options node and stored the defaults
             }
             finally
             {
