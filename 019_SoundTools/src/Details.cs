@@ -38,7 +38,7 @@ namespace SoundTools
 
 		private void InitializeComponent()
 		{
-			this.table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, AutoSize = true };
+			this.table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, AutoSize = true, Padding = new Padding(8) };
 			this.dataFileName = AddRow("Name");
 			this.dataFilePath = AddRow("Path");
 			this.dataSize = AddRow("Size");

@@ -123,7 +123,7 @@ namespace SoundTools019
         // ---- job 1: add WAV files ----
 
         [Fact]
-        public void AddSourceDirectory_ScansTopOrAllDirectories_WithChannelsFromTheHeader()
+        public void SourceDirectoryScan_TopOrAllDirectories_WithChannelsFromTheHeader()
         {
             Wav("mono.wav", 1);
             Wav(@"sub/stereo.wav", 2);
