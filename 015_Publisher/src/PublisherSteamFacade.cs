@@ -317,7 +317,7 @@ namespace Publisher
 
                 var cfg = new ManagerConfigWrap();
                 // config.bin is resolved next to the entry executable, not the working directory.
-                cfg.Load(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location) + @"\config.bin");
+                cfg.Load(Path.Combine(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location), "config.bin"));
 
                 _steamApi = new LockedWrapper<ISteamAPIWrap>(new SteamAPIWrap());
 
@@ -348,6 +348,7 @@ namespace Publisher
                             api.Publisher.OnPublishComplete += (sender, args) => Invoke(() => OnPublishCompleted(args));
                             api.Publisher.OnPublishFail += (sender, args) => Invoke(() => OnPublishFailed(args));
                             api.DetailClient.DetailsReceived += (sender, args) => Invoke(() => OnDetailsReceived(args));
+                            api.DetailClient.DetailsFailed += (sender, args) => Invoke(() => UgcDetailsFailed.Raise(this, args as PublishedFailedArgs ?? new PublishedFailedArgs { ErrorCode = args.ErrorCode, SteamErrorCode = args.SteamErrorCode, ErrorMessage = args.ErrorMessage }));
 
                             api.Publisher.OnCreateItemComplete += (sender, args) => Invoke(() => HandleCreateItemComplete(args));
                             api.Publisher.OnCreateItemFailed += (sender, args) => Invoke(() => HandleCreateItemFailed(args));
@@ -371,9 +372,10 @@ namespace Publisher
             });
 
             // Runs on a thread-pool thread, not the UI context, so SteamInitialized subscribers
-            // must marshal themselves. If the init task faulted, Result throws here.
+            // must marshal themselves. A faulted init task is reported as an initialization failure.
             _steamInitTask.ContinueWith((predeceasingTask) => {
-                OnSteamInitialized(new SteamInitializedEventArgs(predeceasingTask.Result));
+                if (predeceasingTask.IsFaulted) Logger.Error("Steam initialization failed", predeceasingTask.Exception);
+                OnSteamInitialized(new SteamInitializedEventArgs(predeceasingTask.IsFaulted ? SteamInitStatus.SteamInitializationFailed : predeceasingTask.Result));
             });
 
             _steamInitTask.Start();

@@ -83,7 +83,7 @@ namespace PublisherCmd
             // Non-fatal validation errors are tolerated and publishing goes on.
             if (!validation.IsValid)
             {
-                if (validation.Errors.Any(t => t.Severity == Severity.Fatal))
+                if (validation.Errors.Any(t => t.Severity == Severity.Error))
                 {
                     throw new ValidationErrorException(validation.Errors);
                 }

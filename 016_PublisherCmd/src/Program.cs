@@ -207,13 +207,13 @@ namespace PublisherCmd
             {
                 switch (status)
                 {
-                    case SteamInitStatus.SteamNotRunning:
+                    case SteamInitStatus.SteamIsNotRunning:
                         return 17;
                         
-                    case SteamInitStatus.SteamUserNotLoggedOn:
+                    case SteamInitStatus.SteamIsOffline:
                         return 18;
                         
-                    case SteamInitStatus.SteamAppIdNotMatching:
+                    case SteamInitStatus.SteamInitializationFailed:
                         return 19;
                      
                     default:

@@ -1,0 +1,81 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+
+namespace Utils.GameData
+{
+    /// <summary>
+    /// A signature file beside a package: "name.pbo.keyname.bisign".
+    /// </summary>
+    public class SignatureFile
+    {
+        public SignatureFile(string fullName, bool isValid)
+        {
+            FullName = fullName;
+            IsValid = isValid;
+        }
+
+        public string FullName { get; private set; }
+        public bool IsValid { get; private set; }
+    }
+
+    public class SignedPboFile
+    {
+        public SignedPboFile(string fullName, IList<SignatureFile> signatureFiles)
+        {
+            FullName = fullName;
+            SignatureFiles = signatureFiles;
+        }
+
+        public string FullName { get; private set; }
+        public IList<SignatureFile> SignatureFiles { get; private set; }
+    }
+
+    public class SignatureCheckResult
+    {
+        public SignatureCheckResult(IList<SignedPboFile> pboFiles)
+        {
+            PboFiles = pboFiles;
+        }
+
+        public IList<SignedPboFile> PboFiles { get; private set; }
+    }
+
+    /// <summary>
+    /// Checks the signature files of the packages in the content's addons folder. A signature file
+    /// is valid when it holds the name of the key it was made with (the part of its file name
+    /// between the package name and ".bisign"), zero-terminated, followed by that key: a length
+    /// and an RSA public key blob of that length.
+    /// </summary>
+    public class SignatureChecker
+    {
+        public SignatureCheckResult Check(string rootDir)
+        {
+            var addons = Path.Combine(rootDir, "addons");
+            var pbos = new[] { "*.pbo", "*.ebo" }.SelectMany(p => Directory.EnumerateFiles(addons, p));
+            return new SignatureCheckResult(pbos.Select(pbo => new SignedPboFile(pbo,
+                Directory.EnumerateFiles(addons, Path.GetFileName(pbo) + ".*.bisign")
+                    .Select(sig => new SignatureFile(sig, IsValidSignatureFile(sig, KeyNameOf(pbo, sig))))
+                    .ToList())).ToList());
+        }
+
+        private static string KeyNameOf(string pbo, string signatureFile)
+        {
+            var name = Path.GetFileName(signatureFile);
+            var start = Path.GetFileName(pbo).Length + 1;
+            return name.Substring(start, name.Length - start - ".bisign".Length);
+        }
+
+        private static bool IsValidSignatureFile(string path, string keyName)
+        {
+            var data = File.ReadAllBytes(path);
+            var end = Array.IndexOf(data, (byte)0);
+            if (end < 0 || Encoding.ASCII.GetString(data, 0, end) != keyName || end + 5 > data.Length) return false;
+            var keyLength = BitConverter.ToInt32(data, end + 1);
+            var key = end + 5;
+            return keyLength >= 20 && key + keyLength <= data.Length && Encoding.ASCII.GetString(data, key + 8, 4) == "RSA1";
+        }
+    }
+}
