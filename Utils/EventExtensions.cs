@@ -2,11 +2,16 @@ using System;
 
 namespace Utils
 {
+    /// <summary>
+    /// Raises an event through a copy of its delegate, so an event without handlers (null) is skipped.
+    /// </summary>
     public static class EventExtensions
     {
-        /// <summary>
-        /// Calls the handler when anyone is subscribed; does nothing for a null handler.
-        /// </summary>
+        public static void Raise(this EventHandler handler, object sender, EventArgs e)
+        {
+            handler?.Invoke(sender, e);
+        }
+
         public static void Raise<T>(this EventHandler<T> handler, object sender, T e)
         {
             handler?.Invoke(sender, e);
