@@ -92,24 +92,25 @@ namespace SteamLayerWrap
     }
 
     /// <summary>
-    /// Results waiting for the next Simulate.
+    /// Results waiting for Simulate. Like answers from the Steam servers, each is due only some
+    /// time after its request, so a caller always gets to store what its call returned first.
     /// </summary>
     internal class CallbackQueue
     {
-        private readonly Queue<Action> _pending = new Queue<Action>();
+        private static readonly TimeSpan Latency = TimeSpan.FromMilliseconds(50);
+        private readonly Queue<KeyValuePair<DateTime, Action>> _pending = new Queue<KeyValuePair<DateTime, Action>>();
 
         public void Post(Action callback)
         {
-            lock (_pending) _pending.Enqueue(callback);
+            lock (_pending) _pending.Enqueue(new KeyValuePair<DateTime, Action>(DateTime.UtcNow + Latency, callback));
         }
 
         public void RunAll()
         {
-            Action[] due;
+            var due = new List<Action>();
             lock (_pending)
             {
-                due = _pending.ToArray();
-                _pending.Clear();
+                while (_pending.Count > 0 && _pending.Peek().Key <= DateTime.UtcNow) due.Add(_pending.Dequeue().Value);
             }
             foreach (var callback in due) callback();
         }
