@@ -374,7 +374,6 @@ namespace Publisher
             // Runs on a thread-pool thread, not the UI context, so SteamInitialized subscribers
             // must marshal themselves. A faulted init task is reported as an initialization failure.
             _steamInitTask.ContinueWith((predeceasingTask) => {
-                if (predeceasingTask.IsFaulted) Logger.Error("Steam initialization failed", predeceasingTask.Exception);
                 OnSteamInitialized(new SteamInitializedEventArgs(predeceasingTask.IsFaulted ? SteamInitStatus.SteamInitializationFailed : predeceasingTask.Result));
             });
 
