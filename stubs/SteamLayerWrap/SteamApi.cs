@@ -1,13 +1,12 @@
 // Stand-in for the Steam client and native API behind 020_SteamLayerWrap (decompiled C++/CLI that
 // cannot be built here): the managed API of the 020 classes that 015_Publisher calls, working on the
 // plain folder of WorkshopStore. Every result arrives later as an event, raised from Simulate, which
-// SteamAPIRunner calls on its own thread; never inside the call that asked for it.
+// 015's SteamAPIRunner calls on its own thread; never inside the call that asked for it.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading;
-using Utils;
 using UtilsCLI;
 
 namespace SteamLayerWrap
@@ -402,41 +401,6 @@ namespace SteamLayerWrap
                 File.Copy(source, destination, true);
                 CopyComplete?.Invoke(this, arg);
             });
-        }
-    }
-
-    /// <summary>
-    /// Pumps the Steam callbacks: calls Simulate on a background thread until Stop.
-    /// </summary>
-    public class SteamAPIRunner
-    {
-        private readonly LockedWrapper<ISteamAPIWrap> _api;
-        private volatile bool _stop;
-        private Thread _thread;
-
-        public SteamAPIRunner(LockedWrapper<ISteamAPIWrap> api)
-        {
-            _api = api;
-        }
-
-        public void Run()
-        {
-            _stop = false;
-            _thread = new Thread(() =>
-            {
-                while (!_stop)
-                {
-                    _api.Do(api => api.Simulate());
-                    Thread.Sleep(20);
-                }
-            }) { IsBackground = true, Name = "SteamAPIRunner" };
-            _thread.Start();
-        }
-
-        public void Stop()
-        {
-            _stop = true;
-            _thread?.Join();
         }
     }
 }
