@@ -3,8 +3,8 @@ using System.IO;
 using System.Linq;
 using LibCommon;
 using LibCommon.Extension_methods;
-using LibCommon.Helpers.FileSystem;
-using LibCommon.Logger;
+using static LibCommon.Helpers.FileSystem;
+using static LibCommon.Logger;
 
 namespace DayzToolsInstaller
 {

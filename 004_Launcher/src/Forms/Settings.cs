@@ -6,8 +6,8 @@ using System.Windows.Forms;
 using LibCommon;
 using LibCommon.Extension_methods;
 
-using Launcher.Helpers.Windows;
-using Launcher.Helpers.Tools;
+using static Launcher.Helpers.Windows;
+using static Launcher.Helpers.Tools;
 using Launcher.Themes;
 
 namespace Launcher.Forms

@@ -1,7 +1,7 @@
 using LibCommon.Extension_methods;
 using LibCommon.FormModels;
 using LibCommon.Helpers;
-using LibCommon.Logger;
+using static LibCommon.Logger;
 
 namespace Launcher.Helpers
 {

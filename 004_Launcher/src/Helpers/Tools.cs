@@ -3,8 +3,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using LibCommon.Extension_methods;
-using LibCommon.Hooking;
-using LibCommon.Logger;
+using static LibCommon.Logger;
 using LibCommon.Helpers;
 
 namespace Launcher.Helpers
@@ -243,9 +242,8 @@ namespace Launcher.Helpers
         }
 
         /// <summary>
-        /// All launch settings are static and shared by every subclass. A value set by one tool,
-        /// such as Elevation or RedirectStdOut, carries into the next launch unless that tool sets
-        /// it again.
+        /// All launch settings are static and shared by every subclass; each construction resets
+        /// them, so nothing set for one tool, such as Args or Elevation, carries into the next launch.
         /// </summary>
         internal class Process : System.Diagnostics.Process
         {
@@ -261,9 +259,15 @@ namespace Launcher.Helpers
             public static bool SingleInstance = false;
             public static bool CheckBeforeRun = true;
 
-            internal Process() {}
+            internal Process()
+            {
+                Args = new string[] { };
+                Elevation = CreateNoWindow = RedirectStdOut = SingleInstance = false;
+                MaxExecTime = 0;
+                DisplayOutput = CheckBeforeRun = true;
+            }
 
-            internal Process(string filename, string workingdir, string[] args)
+            internal Process(string filename, string workingdir, string[] args) : this()
             {
                 FileName = filename;
                 WorkingDir = workingdir;
@@ -301,8 +305,8 @@ namespace Launcher.Helpers
                     processStartInfo = new ProcessStartInfo
                     {
                         Verb = elevation ? "runas" : "",
-                        FileName = redirectStdOut ? $"{workingDir}\\{fileName.Clean()}" : fileName.Clean(),
-                        WorkingDirectory = workingDir,
+                        FileName = FindProgram(fileName, workingDir, redirectStdOut),
+                        WorkingDirectory = OnDisk(workingDir),
                         Arguments = string.Join(" ", args),
                         RedirectStandardOutput = redirectStdOut,
                         RedirectStandardError = redirectStdOut,
@@ -344,6 +348,7 @@ namespace Launcher.Helpers
                 try
                 {
                     p.Start();
+                    Pid = p.Id;
 
                     if (redirectStdOut)
                     {
@@ -378,6 +383,40 @@ namespace Launcher.Helpers
                     Console.WriteLine(string.Empty);
 
                 return p.ExitCode;
+            }
+
+            /// <summary>
+            /// The program is looked for in the working folder first, with ".exe" added to a name
+            /// that has none, as the Windows shell does; otherwise the name is left to the shell.
+            /// </summary>
+            private static string FindProgram(string fileName, string workingDir, bool redirectStdOut)
+            {
+                foreach (var candidate in new[] { fileName, fileName + ".exe" })
+                {
+                    var path = OnDisk(Path.Combine(workingDir ?? "", candidate));
+                    if (path.IsFile()) return path;
+                }
+                return redirectStdOut ? $"{workingDir}\\{fileName}" : fileName;
+            }
+
+            /// <summary>
+            /// The path as it is spelt on disk. Windows matches names whatever their case and takes
+            /// "\"; Mono starts a program or enters a folder only by its exact name, so each part is
+            /// looked up there.
+            /// </summary>
+            private static string OnDisk(string path)
+            {
+                if (path.IsNullOrEmpty() || Path.DirectorySeparatorChar == '\\') return path;
+                path = path.Replace('\\', '/');
+                if (!Path.IsPathRooted(path)) return path;
+                var found = "/";
+                foreach (var part in path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    var names = Directory.Exists(found) ? Directory.GetFileSystemEntries(found).Select(Path.GetFileName).ToArray() : new string[] { };
+                    found = Path.Combine(found, names.FirstOrDefault(n => n == part)
+                        ?? names.FirstOrDefault(n => string.Equals(n, part, StringComparison.OrdinalIgnoreCase)) ?? part);
+                }
+                return found;
             }
         }
     }

@@ -1,10 +1,7 @@
 using System;
 using System.Security.Principal;
-using Launcher.FormModels;
-using LibCommon.Enum;
 using LibCommon.Extension_methods;
-using LibCommon.Hooking;
-using LibCommon.Logger;
+using static LibCommon.Logger;
 
 namespace Launcher.Helpers
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using LibCommon.Extension_methods;
-using LibCommon.Logger;
-using LibCommon.Scraper;
+using static LibCommon.Logger;
 
 namespace Launcher.Themes
 {

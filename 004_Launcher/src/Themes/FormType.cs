@@ -1,0 +1,10 @@
+namespace Launcher.Themes
+{
+    /// <summary>The kinds of window Generic.Initialize styles.</summary>
+    public enum FormType
+    {
+        Form,
+        DialogBox,
+        SplashScreen
+    }
+}
