@@ -212,6 +212,7 @@ namespace Launcher.Forms
             {
                 return;
             }
+            _statusWorkdrive = _statusWorkbench = false;
 
             // The tooltip is built in stages. It starts as "not mounted", becomes "configuration
             // seems incorrect" once the root exists, and is replaced by the comparison result only
