@@ -99,9 +99,9 @@ namespace Tests.Launcher004
 
         /// <summary>
         /// Clicks the button with this text in the next window that shows one (a message box or a
-        /// dialog) while action runs on this thread's message loop.
+        /// dialog) while action runs on this thread's message loop; false when none showed.
         /// </summary>
-        protected static void Answer(string button, Action action)
+        protected static bool Answer(string button, Action action)
         {
             var timer = new System.Windows.Forms.Timer { Interval = 200 };
             var clicked = false;
@@ -120,7 +120,7 @@ namespace Tests.Launcher004
             timer.Start();
             action();
             timer.Dispose();
-            Assert.True(clicked, $"no window offered {button}");
+            return clicked;
         }
 
         private static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));

@@ -86,13 +86,15 @@ namespace Tests.Launcher004
                 Assert.Equal(new[] { $"{Tools}/Workdrive|/y /Silent /nowarnings /mount P: {Config.WorkDirPath}", $"{Tools}/Workdrive|/ExtractGameData" },
                     Logged(StubLog(@"Workdrive\Workdrive.exe"), 2));
 
-                Answer("OK", () => Click(main, "generalBinMakeRulesToolStripMenuItem"));
+                Assert.True(Answer("OK", () => Click(main, "generalBinMakeRulesToolStripMenuItem")));
                 Assert.Equal(new[] { $"{Tools}/_Deploy|/binMakeRules /parent=Launcher /silent" }, Logged(StubLog(@"_Deploy\Installer.exe")));
+                File.Delete(Path.Combine(Tools, "_Deploy", "Installer.exe"));
+                Assert.False(Answer("OK", () => Click(main, "generalBinMakeRulesToolStripMenuItem")), "no rules without the installer");
 
                 Click(main, "openCmdInToolsToolStripMenuItem");
                 Assert.Equal(Tools + "|", Logged(cmdLog, cmdBefore + 1).Last());
 
-                Answer("Yes", () => Click(main, "exportSettingsToolStripMenuItem"));
+                Assert.True(Answer("Yes", () => Click(main, "exportSettingsToolStripMenuItem")));
                 var save = Path.Combine(Tools, "Storage", "Save");
                 Assert.Equal(File.ReadAllText(Config.SettingsPath), File.ReadAllText(Path.Combine(save, "settings.ini")));
                 Assert.Contains($"\"path\"=\"{Tools}\"", File.ReadAllText(Path.Combine(save, "DayZTools.reg")));
@@ -137,7 +139,7 @@ namespace Tests.Launcher004
                 Get<RadioButton>(settings, "mountTools").Checked = true;
                 Get<CheckBox>(settings, "checkBoxRunOnStartup").Checked = true;
                 Get<CheckBox>(settings, "checkBoxHide").Checked = true;
-                Answer("No", () => Click(settings, "buttonSave"));
+                Assert.True(Answer("No", () => Click(settings, "buttonSave")));
             }
             Assert.Equal(new[] { "1", "1", "1", Work, "Q" }, new[] { ("Tools", "Hide"), ("Tools", "Mount"), ("ProjectDrive", "User"),
                 ("ProjectDrive", "Path"), ("ProjectDrive", "Letter") }.Select(k => Config.IniGet(k.Item1, k.Item2, "")));
@@ -169,7 +171,7 @@ namespace Tests.Launcher004
                 Assert.True(main.Visible);
 
                 Assert.Equal(new[] { Path.Combine(Tools, "Docs", "License") }, Explorer(() => Click(main, "licenseToolStripMenuItem")).Select(p => p.Replace('\\', '/')));
-                Answer("OK", () => Click(main, "aboutDayZToolsToolStripMenuItem"));
+                Assert.True(Answer("OK", () => Click(main, "aboutDayZToolsToolStripMenuItem")));
             }
 
             // Quit ends the message loop of its own thread, so it runs on one of its own.

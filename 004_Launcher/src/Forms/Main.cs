@@ -502,8 +502,8 @@ namespace Launcher.Forms
         private void generalBinMakeRulesToolStripMenuItem_Click(object sender, EventArgs e)
         {
             Launcher.Helpers.Tools.Installer i = new Launcher.Helpers.Tools.Installer();
-            i.BinMakeRules();
-            new DialogBox(null, @"The ruleset for BinMake has been generated.");
+            if(i.BinMakeRules())
+                new DialogBox(null, @"The ruleset for BinMake has been generated.");
         }
         // =====================================================================
         private void exportSettingsToolStripMenuItem_Click(object sender, EventArgs e)

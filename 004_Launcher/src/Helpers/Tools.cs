@@ -24,14 +24,15 @@ namespace Launcher.Helpers
                 CheckBeforeRun = false;
             }
 
-            internal void BinMakeRules()
+            /// <summary>True once the installer has run and exited with 0.</summary>
+            internal bool BinMakeRules()
             {
                 Args = new[] {
                     "/binMakeRules",
                     $"/parent=Launcher",
                     "/silent",
                 };
-                Run();
+                return Run(true) == 0;
             }
         }
 
@@ -277,12 +278,12 @@ namespace Launcher.Helpers
             internal static bool IsRunning() => GetProcesses().Any(x => x.Id == Pid);
 
             /// <summary>
-            /// Passes no waitForExit, so it returns 0 right after a successful start and -1 if the
-            /// start throws.
+            /// Without waitForExit it returns 0 right after a successful start; with it, the exit
+            /// code. It returns -1 if the start throws.
             /// </summary>
-            protected static int Run()
+            protected static int Run(bool waitForExit = false)
             {
-                return ToolProcess(FileName, WorkingDir, Args, Elevation, CreateNoWindow, RedirectStdOut, MaxExecTime, DisplayOutput);
+                return ToolProcess(FileName, WorkingDir, Args, Elevation, CreateNoWindow, RedirectStdOut, MaxExecTime, DisplayOutput, waitForExit);
             }
 
             private static int ToolProcess(string fileName, string workingDir, string[] args,
@@ -394,7 +395,7 @@ namespace Launcher.Helpers
                 foreach (var candidate in new[] { fileName, fileName + ".exe" })
                 {
                     var path = OnDisk(Path.Combine(workingDir ?? "", candidate));
-                    if (path.IsFile()) return path;
+                    if (path.IsFile()) return Path.GetFullPath(path);
                 }
                 return redirectStdOut ? $"{workingDir}\\{fileName}" : fileName;
             }
