@@ -4,11 +4,11 @@
 // .csproj); it records its working folder and arguments in <name>.log beside itself and exits 0.
 using System;
 using System.IO;
+using System.Reflection;
 
 static class Program {
     static int Main(string[] args) {
-        var exe = AppDomain.CurrentDomain.BaseDirectory + Path.GetFileNameWithoutExtension(Environment.GetCommandLineArgs()[0]);
-        File.AppendAllText(exe + ".log", Environment.CurrentDirectory + "|" + string.Join(" ", args) + Environment.NewLine);
+        File.AppendAllText(Path.ChangeExtension(Assembly.GetEntryAssembly().Location, ".log"), Environment.CurrentDirectory + "|" + string.Join(" ", args) + Environment.NewLine);
         return 0;
     }
 }
