@@ -61,7 +61,7 @@ namespace AddonBuilder
             // project dir - e.g. "X:\MyMod",
             string projectName = Path.GetFileName( cfg.ProjectDir.ToLowerInvariant().TrimEnd( Path.DirectorySeparatorChar ) ).ToLowerInvariant();
             // addonSubdir - e.g. "addons/myAddon/"
-            string addonSubdir = cfg.SourceDir.ToLowerInvariant().Substring( cfg.SourceDir.ToLowerInvariant().IndexOf( projectName ) + projectName.Length );
+            string addonSubdir = cfg.SourceDir.ToLowerInvariant().Substring( cfg.SourceDir.ToLowerInvariant().IndexOf( projectName, Math.Min( Math.Max( 0, cfg.ProjectDir.TrimEnd( Path.DirectorySeparatorChar ).Length - projectName.Length ), cfg.SourceDir.Length ) ) + projectName.Length );
             // Strips separators left at both ends, so "\addons\myaddon\" becomes "addons\myaddon"
             // and Path.Combine does not treat it as rooted.
             addonSubdir = addonSubdir.Trim( Path.DirectorySeparatorChar );
@@ -190,7 +190,7 @@ namespace AddonBuilder
                 try
                 {
                     // Checked before each task, so a cancel that arrives during a task takes
-                    // effect once that task returns, unless the task itself honours CancleAsync.
+                    // effect once that task returns, unless the task itself honours CancelAsync.
                     if ( CancelationPending )
                     {
                         // Result is left at its default here, unlike the cancel below, which sets
@@ -236,7 +236,7 @@ namespace AddonBuilder
             }
             foreach (var task in _tasks)
             {
-                task.CancleAsync();
+                task.CancelAsync();
             }
         }
 

@@ -277,7 +277,7 @@ namespace AddonBuilder
                     }
                 },
                 {
-                    "cfgConvert:", cfgConvertExe =>
+                    "cfgConvert:|cfgconvert:", cfgConvertExe =>
                     {
                         if (!File.Exists(cfgConvertExe))
                         {
@@ -288,7 +288,7 @@ namespace AddonBuilder
                     }
                 },
                 {
-                    "fileBank:", fileBankExe =>
+                    "fileBank:|filebank:", fileBankExe =>
                     {
                         if (!File.Exists(fileBankExe))
                         {
@@ -299,7 +299,7 @@ namespace AddonBuilder
                     }
                 },
                 {
-                    "dsSignFile:", dsSignFileExe =>
+                    "dsSignFile:|dssignfile:", dsSignFileExe =>
                     {
                         if (!File.Exists(dsSignFileExe))
                         {

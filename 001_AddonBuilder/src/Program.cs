@@ -109,14 +109,7 @@ namespace AddonBuilder
                     AddConsoleLogger();
                     PrintHeaderToLogger();
 
-                    // App is constructed and initialized before the message box, so
-                    // Application.Current and its resources exist when the box is shown.
-                    HideConsole.HideConsoleWindow();
-                    
-                    var app = new App();
-                    app.InitializeComponent();
-                    
-                    SharedResources.ModernMessageBox.Show("Arma 3 Tools are not installed.", "Error during Steam initialization");
+                    ShowSteamError("Arma 3 Tools are not installed.");
                     return false;
                 }
 
@@ -131,16 +124,27 @@ namespace AddonBuilder
 
                     AddConsoleLogger();
                     PrintHeaderToLogger();
-                    HideConsole.HideConsoleWindow();
-
-                    var app = new App();
-                    app.InitializeComponent();
-                    
-                    SharedResources.ModernMessageBox.Show(e.Message, "Error during Steam initialization");
+                    ShowSteamError(e.Message);
                 }
 
                 return false;
             }
+        }
+
+        /// <summary>
+        /// Kept apart from InitializeSteam, which batch runs call too: a method that names a window
+        /// type cannot be compiled where no window library exists.
+        /// </summary>
+        private static void ShowSteamError(string message)
+        {
+            // App is constructed and initialized before the message box, so
+            // Application.Current and its resources exist when the box is shown.
+            HideConsole.HideConsoleWindow();
+
+            var app = new App();
+            app.InitializeComponent();
+
+            SharedResources.ModernMessageBox.Show(message, "Error during Steam initialization");
         }
 
 
@@ -231,23 +235,23 @@ namespace AddonBuilder
                 return;
             }
 
-            var consoleAppender = new ColoredConsoleAppender
+            var consoleAppender = new ManagedColoredConsoleAppender
             {
                 Layout = new PatternLayout("[%date] [%-5level]: %message%newline")
             };
 
             // Levels without a mapping, such as Warn, keep the console's default colors.
-            consoleAppender.AddMapping(new ColoredConsoleAppender.LevelColors
+            consoleAppender.AddMapping(new ManagedColoredConsoleAppender.LevelColors
             {
-                Level = Level.Error, ForeColor = ColoredConsoleAppender.Colors.Red | ColoredConsoleAppender.Colors.HighIntensity,
+                Level = Level.Error, ForeColor = ConsoleColor.Red,
             });
-            consoleAppender.AddMapping(new ColoredConsoleAppender.LevelColors
+            consoleAppender.AddMapping(new ManagedColoredConsoleAppender.LevelColors
             {
-                Level = Level.Debug, ForeColor = ColoredConsoleAppender.Colors.Green,
+                Level = Level.Debug, ForeColor = ConsoleColor.DarkGreen,
             });
-            consoleAppender.AddMapping(new ColoredConsoleAppender.LevelColors
+            consoleAppender.AddMapping(new ManagedColoredConsoleAppender.LevelColors
             {
-                Level = Level.Info, ForeColor = ColoredConsoleAppender.Colors.White,
+                Level = Level.Info, ForeColor = ConsoleColor.Gray,
             });
             // This must run after the layout and mappings are set, since log4net applies them
             // here.

@@ -19,7 +19,7 @@ namespace AddonBuilder.Tasks
         /// </summary>
         public PackTask(string FilebankExe, string packDir, [NotNull] string destDir, string addonPrefix, string excludeListPath) : base(FilebankExe)
         {
-            TaskId = TaskIds.FileBank;
+            TaskId = (int)TaskIds.FileBank;
 
             PackDir = Path.GetFullPath(packDir);
             if (!Directory.Exists(PackDir)) throw new DirectoryNotFoundException(PackDir);
