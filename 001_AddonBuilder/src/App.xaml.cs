@@ -6,6 +6,7 @@ namespace AddonBuilder
     using System.Text;
     using Utils;
     using Properties;
+    using MessageBox = System.Windows.MessageBox;
 
     /// <summary>
     ///     Interaction logic for App.xaml

@@ -1,7 +1,8 @@
 // Stand-in for Binarize, the tools' converter of models, worlds and textures, as the addon builder calls it:
 //   binarize [-noLogs] [-option=value ...] -exclude=<exclude.lst> <source folder> <destination folder>
 //       copies the addon's files into the destination in the same layout, leaving out config.cpp (the
-//       builder converts configs itself) and the files that match the patterns of the exclude list;
+//       builder converts configs itself), textures.lst and the files that match the patterns of the exclude
+//       list; a .tga/.png texture is taken only when textures.lst names it, and is written as .paa;
 //   binarize -texheader [-option=value ...] <folder> <destination folder>
 //       writes texHeaders.bin, the list of the folder's .paa/.pac textures with their sizes, into the
 //       destination; with no texture it writes nothing.
@@ -45,10 +46,17 @@ static class Program {
         var patterns = exclude != null && File.Exists(exclude)
             ? File.ReadAllText(exclude).Split(new[] { ';', ',', '\r', '\n' }, StringSplitOptions.RemoveEmptyEntries).Select(p => p.Trim()).Where(p => p.Length > 0).ToArray()
             : new string[0];
+        var lst = Path.Combine(source, "textures.lst");
+        var listed = File.Exists(lst) ? File.ReadAllLines(lst).Select(l => l.Trim().Replace('\\', '/')).ToArray() : new string[0];
         foreach (var file in files) {
             var name = Path.GetFileName(file);
-            if (name.Equals("config.cpp", StringComparison.OrdinalIgnoreCase) || patterns.Any(p => Matches(name, p))) continue;
+            if (name.Equals("config.cpp", StringComparison.OrdinalIgnoreCase) || name.Equals("textures.lst", StringComparison.OrdinalIgnoreCase) ||
+                patterns.Any(p => Matches(name, p))) continue;
             var target = Path.Combine(dest, file);
+            if (Matches(name, "*.tga") || Matches(name, "*.png")) {
+                if (!listed.Any(l => l.Length > 0 && (file.Replace('\\', '/').EndsWith(l, StringComparison.OrdinalIgnoreCase) || l.EndsWith(file.Replace('\\', '/'), StringComparison.OrdinalIgnoreCase)))) continue;
+                target = Path.ChangeExtension(target, ".paa");
+            }
             if (target == Path.Combine(source, file)) continue;
             Directory.CreateDirectory(Path.GetDirectoryName(target));
             File.Copy(Path.Combine(source, file), target, true);
