@@ -8,7 +8,7 @@ namespace Utils
         /// <summary>
         /// The object as XML text, for log dumps.
         /// </summary>
-        public static string SerializeToString(object value)
+        public static string SerializeToString(this object value)
         {
             using (var writer = new StringWriter())
             {

@@ -10,6 +10,7 @@ namespace Publisher
     using SharedResources;
     using Utils;
     using Utils.Steam;
+    using MessageBox = System.Windows.MessageBox;
 
     /// <summary>
     /// Interaction logic for App.xaml

@@ -202,7 +202,7 @@ namespace Publisher
             {
                case SteamVisibility.Public:
                   return "Public";
-               case SteamVisibility.FriendsOnly:
+               case SteamVisibility.Friends:
                   return "Friends";
                case SteamVisibility.Private:
                   return "Private";
@@ -459,13 +459,13 @@ namespace Publisher
                case PublishState.Failed:
                   IsRunning = false;
                   break;
-               case PublishState.CoppingContentToTempDir:
+               case PublishState.CopyingToTempDirectory:
                   PublishProgressStatus = Strings.Progress_CopingToTemp;
                   break;
-               case PublishState.Uploading:
+               case PublishState.PublishingToSteamWorkshop:
                   PublishProgressStatus = Strings.PublishItemToWorkshop;
                   break;
-               case PublishState.ApplyingPreview:
+               case PublishState.CopyingFile:
                   PublishProgressStatus = Strings.Progress_CopingToTemp;
                   break;
             }
@@ -481,9 +481,11 @@ namespace Publisher
       {
          try
          {
+            _connectionChecker.StatusChanged += _connectionChecker_StatusChanged;
+            _connectionChecker.StartChecking(InternetConnCheckSpan);
             var result = await _publishingWorker.PublishWorkshopItemAsync();
             _publishedId = result.SteamId;
-            IsCompletedSuccessfully = true;
+            OnPublishCompleted();
          }
          catch (Exception exc)
          {
@@ -542,6 +544,7 @@ namespace Publisher
 
          // Runs after both success and failure, so the window always leaves the running state.
          // IsCompleted means finished, not succeeded.
+         _connectionChecker.StopChecking();
          IsCompleted = true;
          IsRunning = false;
       }

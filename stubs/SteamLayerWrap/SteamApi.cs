@@ -40,6 +40,10 @@ namespace SteamLayerWrap
         public List<string> Tags { get; set; }
         public int Visibility { get; set; }
         public ulong AuthorId { get; set; }
+        /// <summary>
+        /// The author's name (014's dependency list); the store knows only the signed-in user's.
+        /// </summary>
+        public string Author { get; set; }
         public ulong FileSize { get; set; }
     }
 
@@ -219,6 +223,7 @@ namespace SteamLayerWrap
                 Tags = values.TryGetValue("tags", out value) ? value.Split(',').Select(t => t.Trim()).Where(t => t.Length > 0).ToList() : new List<string>(),
                 Visibility = values.TryGetValue("visibility", out value) ? int.Parse(value) : PublishedVisibility.Public,
                 AuthorId = values.TryGetValue("author", out value) ? ulong.Parse(value) : 0,
+                Author = values.TryGetValue("author", out value) && value == store.Account()["id"] ? store.Account()["name"] : null,
                 FileSize = store.ContentSize(id),
             };
         }

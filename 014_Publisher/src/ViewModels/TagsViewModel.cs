@@ -12,6 +12,9 @@ namespace Publisher.ViewModels
 
     using Utils;
 
+    using TagFactory = Publisher.TagFactory;
+    using TagGroup = Publisher.TagGroup;
+
     /// <summary>
     /// Edits the tag set of one workshop item. Only groups that apply to the current item type are
     /// shown as checkboxes. Tags outside those groups stay in _tags, so they survive a type switch

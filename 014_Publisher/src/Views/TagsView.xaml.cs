@@ -101,7 +101,7 @@ namespace Publisher.Views
             var allowed = !tags.Contains("Scenario");
             if (allowed == false)
             {
-                ModernMessageBox.Show(Properties.MessageBoxTemplates.ScenarioTagNotAllowed);
+                ModernMessageBox.Show(MessageBoxTemplates.ScenarioTagNotAllowed);
             }
             return allowed;
         }

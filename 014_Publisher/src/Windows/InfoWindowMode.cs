@@ -1,0 +1,11 @@
+namespace Publisher.Windows
+{
+    /// <summary>
+    /// The tab InfoWindow opens on.
+    /// </summary>
+    public enum InfoWindowMode
+    {
+        Info,
+        Links,
+    }
+}

@@ -1,0 +1,134 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+using Publisher;
+using Publisher.Steam;
+using Publisher.ViewModels;
+using Publisher.Windows;
+using SteamLayerWrap;
+
+namespace Tests.Publisher014
+{
+    /// <summary>
+    /// Steam as the publisher's view models see it: a start-up result, a list of items, a quota,
+    /// and uploads that record the descriptor and the files of the uploaded copy.
+    /// </summary>
+    internal class Publisher014Steam : ISteamFacade
+    {
+        public SteamInitStatus InitStatus = SteamInitStatus.Success;
+        public List<SteamFileInfoWrap> Items = new List<SteamFileInfoWrap>();
+        public StorageQuotaInfo Quota = new StorageQuotaInfo { Total = 100UL << 20, Free = 60UL << 20 };
+        public PublishDesc Uploaded;
+        public List<string> UploadedFiles = new List<string>();
+        public ulong NextId = 500;
+
+        public event EventHandler<SteamInitializedEventArgs> SteamInitialized;
+        public event EventHandler<ContentListChangedArgs> PublishedListChanged;
+        public event EventHandler<PublisherCompleteEventArgs> PublishCompleted { add { } remove { } }
+        public event EventHandler<PublisherFailEventArgs> PublishFailed { add { } remove { } }
+        public event EventHandler<PublisherProgressEventArgs> PublishProgress { add { } remove { } }
+        public event EventHandler<PublisherCreateItemCompletedEventArgs> PublisherCreateItemCompleted { add { } remove { } }
+        public event EventHandler<PublisherCreateItemFailedEventArgs> PublisherCreateItemFailed { add { } remove { } }
+        public event EventHandler<FileDownloadAndCopyArg> FileCopyComplete { add { } remove { } }
+        public event EventHandler<UnpublishedArgs> ItemUnpublished { add { } remove { } }
+        public event EventHandler<UGCDetailsArgs> UgcDetailsReceived { add { } remove { } }
+        public event EventHandler<PublishedFailedArgs> UgcDetailsFailed { add { } remove { } }
+
+        public bool IsSteamInitialized { get; private set; }
+        public bool IsSteamOnline { get { return IsSteamInitialized; } }
+        public ulong UserAccountId { get { return 7; } }
+        public string NickName { get { return "tester"; } }
+        public string CachedNickName { get { return NickName; } }
+        public AuthorNameServiceWrap AuthorNameService { get { return null; } }
+
+        public void InitSteam()
+        {
+            IsSteamInitialized = InitStatus == SteamInitStatus.Success;
+            SteamInitialized?.Invoke(this, new SteamInitializedEventArgs(InitStatus));
+        }
+
+        public void RaiseListChanged(params ulong[] added)
+        {
+            PublishedListChanged?.Invoke(this, new ContentListChangedArgs(Items.ToList(), new List<ulong>(), added.ToList(), 1));
+        }
+
+        public Task<ulong> CreateItemAsync()
+        {
+            return Task.FromResult(NextId);
+        }
+
+        public Task UpdateAsync(PublishDesc descriptor, IProgress<int> progress, bool contentOnly, bool contributorItem)
+        {
+            Uploaded = descriptor;
+            UploadedFiles = Directory.GetFiles(descriptor.ContentPath, "*", SearchOption.AllDirectories)
+                .Select(f => f.Substring(descriptor.ContentPath.Length + 1).Replace('\\', '/')).OrderBy(f => f).ToList();
+            return Task.FromResult(0);
+        }
+
+        public Task UpdateAsync(PublishDesc descriptor, IProgress<int> progress) { return UpdateAsync(descriptor, progress, false, false); }
+        public IList<SteamFileInfoWrap> GetPublishedContentList() { return Items.ToList(); }
+        public StorageQuotaInfo GetStorageQuota() { return Quota; }
+        public void Shutdown() { IsSteamInitialized = false; }
+        public void SetSynchronizationContext() { }
+        public bool CheckOnlineStatus() { return IsSteamOnline; }
+        public ISet<string> GetTags() { return new HashSet<string>(); }
+        public void CancelPublishing() { }
+        public void Publish(PublishDesc descriptor) { throw new NotSupportedException(); }
+        public void UpdateOrPublish(PublishDesc descriptor) { throw new NotSupportedException(); }
+        public void Update(PublishDesc descriptor) { throw new NotSupportedException(); }
+        public void UnpublishById(ulong publishedId) { throw new NotSupportedException(); }
+        public void CreateItem() { throw new NotSupportedException(); }
+        public void DownloadPreviewImages(string destinationBase, IEnumerable<IPreviewImageCacheItemCore> list) { throw new NotSupportedException(); }
+        public RequestIdentityWrap RequestDetails(ICollection<ulong> collection) { throw new NotSupportedException(); }
+        public RequestIdentityWrap RequestDetails(ulong id) { throw new NotSupportedException(); }
+    }
+
+    /// <summary>
+    /// Records each message, window and page the view model opens, answers questions with Answer,
+    /// and publishes as the progress window does: through PublishingWorker, into a temporary folder.
+    /// </summary>
+    internal class Publisher014Ui : IPublisherUi, IPublishProgressReporter
+    {
+        public readonly List<string> Shown = new List<string>();
+        public bool Answer = true;
+        public List<IModContentProcessor> Processors;
+        public string TempDir;
+        public ulong CompletedId;
+
+        public bool ShowMessage(string templateKey, params object[] args)
+        {
+            Shown.Add(templateKey);
+            return Answer;
+        }
+
+        public bool ShowText(string textKey, string captionKey, bool askYesNo)
+        {
+            Shown.Add(textKey);
+            return Answer;
+        }
+
+        public bool ShowPublishWindow(ISteamFacade steam, WorkshopItemViewModel item, IEnumerable<IModContentProcessor> processors)
+        {
+            Shown.Add("PublishWindow");
+            Processors = processors.ToList();
+            new PublishingWorker(Processors, item, null, steam, new MaliciousFilesChecker(), this, TempDir).PublishWorkshopItemAsync().Wait();
+            item.Changed = false;
+            return true;
+        }
+
+        public void OpenWebPage(string url) { Shown.Add(url); }
+        public string SelectFolder(string titleKey, string initialFolder) { return null; }
+        public string SelectImageFile(string titleKey) { return null; }
+        public bool ShowTagsWindow(TagsViewModel tags) { return false; }
+        public void ShowOptionsWindow() { }
+        public void ShowInfoWindow(InfoWindowMode mode) { }
+
+        public void SetState(PublishState state) { }
+        public void SetState(PublishState state, object param) { }
+        public void SetProgress(int progress) { }
+        public void SetCompleted(ulong publishedId) { CompletedId = publishedId; }
+        public void ReportCleanupError(Exception exception) { throw exception; }
+    }
+}
