@@ -45,6 +45,10 @@ namespace SteamLayerWrap
         /// </summary>
         public string Author { get; set; }
         public ulong FileSize { get; set; }
+        /// <summary>
+        /// The handle of the item's preview image (previews/handle); 0 when it has none.
+        /// </summary>
+        public ulong PrevfileHandle { get; set; }
     }
 
     public class AuthorNameServiceWrap
@@ -225,6 +229,7 @@ namespace SteamLayerWrap
                 AuthorId = values.TryGetValue("author", out value) ? ulong.Parse(value) : 0,
                 Author = values.TryGetValue("author", out value) && value == store.Account()["id"] ? store.Account()["name"] : null,
                 FileSize = store.ContentSize(id),
+                PrevfileHandle = values.TryGetValue("preview", out value) ? ulong.Parse(value) : 0,
             };
         }
     }
@@ -328,6 +333,14 @@ namespace SteamLayerWrap
                 values["title"] = desc.Name ?? "";
                 values["description"] = desc.Desc ?? "";
                 values["visibility"] = desc.Visibility.ToString();
+            }
+            if (!string.IsNullOrEmpty(desc.PrevFile) && File.Exists(desc.PrevFile))
+            {
+                // Each uploaded preview gets a handle of its own, as a new file would.
+                var handle = (ulong)DateTime.UtcNow.Ticks;
+                Directory.CreateDirectory(Path.Combine(_store.Root, "previews"));
+                File.Copy(desc.PrevFile, Path.Combine(_store.Root, "previews", handle.ToString()), true);
+                values["preview"] = handle.ToString();
             }
             _store.Write(id, values);
             _store.Upload(id, desc.ContentPath, desc.ChangeNotes);

@@ -96,6 +96,7 @@ namespace Tests.Publisher014
         public List<IModContentProcessor> Processors;
         public string TempDir;
         public ulong CompletedId;
+        public Action AfterUpload;
 
         public bool ShowMessage(string templateKey, params object[] args)
         {
@@ -114,6 +115,7 @@ namespace Tests.Publisher014
             Shown.Add("PublishWindow");
             Processors = processors.ToList();
             new PublishingWorker(Processors, item, null, steam, new MaliciousFilesChecker(), this, TempDir).PublishWorkshopItemAsync().Wait();
+            AfterUpload?.Invoke();
             item.Changed = false;
             return true;
         }

@@ -23,7 +23,7 @@ namespace Tests.Publisher014
             _ui.TempDir = Path.Combine(_dir, "temp");
             _steam.Items.Add(new SteamFileInfoWrap { PublishedId = 11, Title = "Old mission", Tags = new List<string> { "Scenario", "Altis" }, Visibility = 1 });
             _steam.Items.Add(new SteamFileInfoWrap { PublishedId = 12, Title = "Old mod", Tags = new List<string> { "Mod", "Weapon" } });
-            _vm = new PublisherViewModel(_steam, _ui);
+            _vm = new PublisherViewModel(_steam, _ui, null);
         }
 
         public void Dispose()
@@ -88,6 +88,12 @@ namespace Tests.Publisher014
             item.Description = "About";
             item.Visibility = SteamVisibility.Public;
             item.UpdateTypeTags(ArmaWorkshopItemType.Mod, new HashSet<string> { "Weapon" });
+            _ui.AfterUpload = () =>
+            {
+                // Steam lists the new item while the progress window is open.
+                _steam.Items.Add(new SteamFileInfoWrap { PublishedId = 500, Title = "My mod", Tags = new List<string> { "Mod", "Weapon" } });
+                _steam.RaiseListChanged(500);
+            };
 
             _vm.PublishCommand.Execute(null);
 
@@ -99,10 +105,6 @@ namespace Tests.Publisher014
             Assert.Equal(500UL, _ui.CompletedId);
             Assert.Equal(new[] { "addons/a.pbo", "meta.cpp" }, _steam.UploadedFiles);
             Assert.False(System.IO.File.Exists(Path.Combine(_dir, "mod", "meta.cpp")));
-
-            _steam.Items.Add(new SteamFileInfoWrap { PublishedId = 500, Title = "My mod", Tags = new List<string> { "Mod", "Weapon" } });
-            _steam.RaiseListChanged(500);
-
             Assert.Equal(500UL, _vm.CurrentSelectedItem.PublishedId);
             Assert.Same(_vm.CurrentSelectedItem, _vm.SelectedListItem);
         }
@@ -111,6 +113,7 @@ namespace Tests.Publisher014
         public void PublishedListChanged_KeepsAnItemWithUnpublishedEdits()
         {
             _vm.Init();
+            var untouched = _vm.Items[0];
             var edited = _vm.Items[1];
             edited.Description = "not yet sent";
             _vm.SelectedListItem = edited;
@@ -119,7 +122,7 @@ namespace Tests.Publisher014
 
             Assert.Same(edited, _vm.Items[1]);
             Assert.Same(edited, _vm.CurrentSelectedItem);
-            Assert.NotSame(_vm.Items[0], _steam.Items[0]);
+            Assert.NotSame(untouched, _vm.Items[0]);
         }
 
         [Fact]

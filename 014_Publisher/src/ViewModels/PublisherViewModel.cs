@@ -30,22 +30,33 @@ namespace Publisher
 
         private readonly ISteamFacade _steam;
         private readonly IPublisherUi _ui;
+        private readonly IPreviewImageLoader _previews;
         private readonly NotifyingProperty<WorkshopItemViewModel> CurrentSelectedItemProperty = N.Create<WorkshopItemViewModel>("CurrentSelectedItem", null);
         private readonly NotifyingProperty<bool> IsSteamReadyProperty = N.Create("IsSteamReady", false);
         private readonly NotifyingProperty<string> NickNameProperty = N.Create<string>("NickName", null);
         private readonly NotifyingProperty<ulong> StorageFreeProperty = N.Create("StorageFree", 0ul);
         private readonly NotifyingProperty<ulong> StorageTotalProperty = N.Create("StorageTotal", 0ul);
         private SynchronizationContext _context;
+        private WorkshopItemViewModel _publishingNewItem;
 
         public PublisherViewModel()
-            : this(new PublisherSteamFacade(), new PublisherDialogs())
+            : this(new PublisherSteamFacade())
         {
         }
 
-        public PublisherViewModel(ISteamFacade steam, IPublisherUi ui)
+        private PublisherViewModel(ISteamFacade steam)
+            : this(steam, new PublisherDialogs(), new PreviewImageLoader(steam))
+        {
+        }
+
+        /// <summary>
+        /// previews may be null: published preview images are then not shown.
+        /// </summary>
+        public PublisherViewModel(ISteamFacade steam, IPublisherUi ui, IPreviewImageLoader previews)
         {
             _steam = steam;
             _ui = ui;
+            _previews = previews;
             Items = new ObservableCollection<WorkshopItemViewModel>();
             CurrentSelectedItem = new WorkshopItemViewModel();
 
@@ -195,6 +206,11 @@ namespace Publisher
 
         public void Shutdown()
         {
+            if (_previews != null)
+            {
+                _previews.Save();
+            }
+
             if (_steam.IsSteamInitialized)
             {
                 _steam.Shutdown();
@@ -239,8 +255,8 @@ namespace Publisher
 
         /// <summary>
         /// Replaces the list with Steam's; items with unpublished edits are kept as they are. The
-        /// selected item stays selected; a new item that was just published (added and no longer
-        /// changed) is selected as the published item it became.
+        /// selected item stays selected; a new item that is being published is replaced by the
+        /// item that Steam added for it.
         /// </summary>
         private void LoadItems(IEnumerable<SteamFileInfoWrap> list, ICollection<ulong> added)
         {
@@ -250,13 +266,23 @@ namespace Publisher
             foreach (var info in list)
             {
                 WorkshopItemViewModel item;
-                Items.Add(kept.TryGetValue(info.PublishedId, out item) ? item : new WorkshopItemViewModel(info));
+                if (!kept.TryGetValue(info.PublishedId, out item))
+                {
+                    item = new WorkshopItemViewModel(info);
+                    if (_previews != null)
+                    {
+                        _previews.Load(item, info.PrevfileHandle);
+                    }
+                }
+
+                Items.Add(item);
             }
 
             var selectId = current == null ? 0 : current.PublishedId;
-            if (current != null && current.PublishedId == 0 && !current.Changed && added != null && added.Count == 1)
+            if (current != null && current == _publishingNewItem && added != null && added.Count == 1)
             {
                 selectId = added.First();
+                _publishingNewItem = null;
             }
 
             if (selectId != 0)
@@ -349,10 +375,13 @@ namespace Publisher
             var processors = item.ItemType == ArmaWorkshopItemType.Mod
                 ? new IModContentProcessor[] { new AddMetadataFileContentProcessor() }
                 : new IModContentProcessor[0];
+            _publishingNewItem = item.PublishedId == 0 ? item : null;
             if (_ui.ShowPublishWindow(_steam, item, processors))
             {
                 UpdateStorageQuota();
             }
+
+            _publishingNewItem = null;
         }
 
         /// <summary>

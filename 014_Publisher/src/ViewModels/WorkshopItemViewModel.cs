@@ -29,6 +29,7 @@ namespace Publisher
         private readonly NotifyingProperty<SteamVisibility> VisibilityProperty = N.Create("Visibility", SteamVisibility.Private);
         private readonly NotifyingProperty<ArmaWorkshopItemType> ItemTypeProperty = N.Create("ItemType", ArmaWorkshopItemType.Mod);
         private readonly NotifyingProperty<string> PreviewImagePathProperty = N.Create<string>("PreviewImagePath", null);
+        private readonly NotifyingProperty<string> PublishedPreviewPathProperty = N.Create<string>("PublishedPreviewPath", null);
         private readonly NotifyingProperty<bool> ChangedProperty = N.Create("Changed", false);
         private readonly HashSet<string> _tags = new HashSet<string>();
 
@@ -121,9 +122,27 @@ namespace Publisher
             }
         }
 
+        /// <summary>
+        /// The preview image the item has on the workshop, once it is downloaded.
+        /// </summary>
+        public string PublishedPreviewPath
+        {
+            get { return GetValue(PublishedPreviewPathProperty); }
+            set
+            {
+                if (SetValue(PublishedPreviewPathProperty, value))
+                {
+                    NotifyPropertyChanged("PrevImageSource");
+                }
+            }
+        }
+
+        /// <summary>
+        /// The chosen preview image, else the published one.
+        /// </summary>
         public ImageSource PrevImageSource
         {
-            get { return BitmapImageHelper.CreateImageSource(PreviewImagePath); }
+            get { return BitmapImageHelper.CreateImageSource(PreviewImagePath ?? PublishedPreviewPath); }
         }
 
         public bool Changed
@@ -211,12 +230,13 @@ namespace Publisher
         }
 
         /// <summary>
-        /// Every change but that of Changed itself marks the item as changed.
+        /// Every change of the item's data marks it as changed; Changed itself and the published
+        /// preview do not.
         /// </summary>
         protected override void NotifyPropertyChanged(string propertyName)
         {
             base.NotifyPropertyChanged(propertyName);
-            if (propertyName != "Changed")
+            if (propertyName != "Changed" && propertyName != "PublishedPreviewPath" && propertyName != "PrevImageSource")
             {
                 Changed = true;
             }
