@@ -103,7 +103,7 @@ namespace Publisher
          var imagePreviewGenerator = imageGenerator;
          var steam = steamFacade;
          var checker = maliciousChecker ?? new MaliciousFilesChecker();
-         _publishingWorker = new PublishingWorker(modContentHandlers, item, imagePreviewGenerator, steam, checker, this, Settings.Default.TempDir);
+         _publishingWorker = new PublishingWorker(modContentHandlers, item, imagePreviewGenerator, steam, checker, this, Settings.Default.UseDefaultTempDir ? null : Settings.Default.TempDir);
 
          // Snapshot of the item at construction. ToList copies the tags, so later edits to the
          // source view model do not reach this description. Name must not be null, because Trim is

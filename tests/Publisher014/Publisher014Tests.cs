@@ -245,5 +245,23 @@ namespace Tests.Publisher014
             Assert.Equal(new[] { "Scenario", "Stratis", "Weapon" }, item.GetTags().OrderBy(t => t));
             Assert.True(item.Changed);
         }
+
+        [Fact]
+        public void SteamErrorRegistry_LoadsAndNamesTheCodesOfTheFailureDialog()
+        {
+            Assert.StartsWith("AccessDenied", SteamErrorRegistry.Errors[15]);
+            Assert.False(SteamErrorRegistry.Errors.ContainsKey(68));
+        }
+
+        [Fact]
+        public void CorruptedSignatures_AreShownWhileAnyFileIsListed()
+        {
+            var result = new CorruptedSignatures();
+            result.CorruptedSignatureFiles.Add("a.pbo.key.bisign");
+            Assert.True(result.ShowCorrupted);
+
+            result.CorruptedSignatureFiles.Clear();
+            Assert.False(result.ShowCorrupted);
+        }
     }
 }
