@@ -21,7 +21,7 @@ Public Class Main
     End Sub
 
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        licenseMgr.main.isSigned(False, "default")
+        LibCommon.Modules.License.IsSigned(False, "default")
         'check if file exists
         If File.Exists(ApplicationExePath) = False Then
             MessageBox.Show("Cannot proceed, exe is missing. " + ApplicationExePath, "Critical error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -41,8 +41,10 @@ Public Class Main
         If Not File.Exists(src.Text) Then
             MsgBox("Cannot proceed, the source file is not valid: " + src.Text, MsgBoxStyle.Critical)
         Else
-            ' The quotes keep a source path with spaces as one argument to the converter.
-            arguments = Application + " """ + src.Text + """"
+            ' The quotes keep a source path with spaces as one argument to the converter. The
+            ' converter goes by its full path, which Mono's Shell needs (it does not search the
+            ' current folder).
+            arguments = """" + ApplicationExePath + """ """ + src.Text + """"
             ' Wait is False, so this returns at once and the converter's outcome is never checked
             ' here.
             Shell(arguments, AppWinStyle.MinimizedFocus, False)

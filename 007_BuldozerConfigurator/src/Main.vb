@@ -9,13 +9,13 @@ Imports LibCommon.Extension_methods
 ''' </summary>
 Public Class Main
 
-    Private ReadOnly _toolsPath As String = LibCommon.Config.InstallDir
+    Private _toolsPath As String
     Private _installPath As String = ""
 
     Private _configFile = My.Resources._1_standard
     Private _settingValue As String = "-buldozer -name=Buldozer -window -noLand -exThreads=0 -noLogs -noAsserts"
     Private _settingName As String = "%External Viewer"
-    Private _dllPath As String = _toolsPath & "\ObjectBuilder"
+    Private _dllPath As String
     Private _gameExe As String = String.Empty
     Private _cfgType As String = ""
     Private _settingValueDev As String = ""
@@ -30,9 +30,12 @@ Public Class Main
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Initialize logger
         LibCommon.Main.Init("BuldozerConfigurator")
+        ' The tools path is known only once LibCommon is initialised.
+        _toolsPath = LibCommon.Config.InstallDir
+        _dllPath = _toolsPath & "\ObjectBuilder"
 
         ' Check license
-        licenseMgr.main.isSigned(False, "default")
+        LibCommon.Modules.License.IsSigned(False, "default")
 
         ' Parse args
         'If arg is directory used it as install directory

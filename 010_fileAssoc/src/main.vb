@@ -375,9 +375,11 @@ Module main
         Or pathToApp.IndexOf("=", StringComparison.Ordinal) <> -1 Then
             Dim fType, fAssoc As AssocResult
             fType = mkFileType(type, pathToApp)
+            ' Without its application the type is not made, so the extension is not pointed at it.
+            If fType = AssocResult.MissingApplication Then Return fType
             fAssoc = mkFileAssoc(type, [extension])
-            ' Only Failed from either step makes the result Failed. Duplicated or
-            ' MissingApplication from mkFileType still yields Succeeded.
+            ' Only Failed from either step makes the result Failed. Duplicated from mkFileType
+            ' still yields Succeeded.
             If fType <> AssocResult.Failed AndAlso fAssoc <> AssocResult.Failed Then
                 Return AssocResult.Succeeded
             End If
@@ -407,6 +409,13 @@ Module main
             pathToApp = configuration.currentPath & "\" & pathToApp
         End If
 
+        ' Start-up parameters (" -play ") follow the application's file name.
+        Dim appArgs As String = ""
+        If pathToApp.IndexOf(" -", StringComparison.Ordinal) <> -1 Then
+            appArgs = pathToApp.Substring(pathToApp.IndexOf(" -", StringComparison.Ordinal))
+            pathToApp = pathToApp.Substring(0, pathToApp.Length - appArgs.Length)
+        End If
+
         'Ensures it exists
         If Not IO.File.Exists(pathToApp) Then
             Return AssocResult.MissingApplication
@@ -422,7 +431,7 @@ Module main
                 ' Closes the quote opened at the command write. For C:\T\A.exe the stored command
                 ' becomes "C:\T\A.exe" "%l". EndsWith here is case-sensitive, so a path ending in
                 ' ".EXE" gets no closing quote.
-                pathToApp += """ "
+                pathToApp += """ " & appArgs.TrimStart()
             Else
                 Console.WriteLine(fileType + ": File type creation failed, the application is missing [" & pathToApp & "]")
                 Return AssocResult.Failed
