@@ -84,6 +84,17 @@ Friend Module Helpers
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Gives the window program of the form's assembly its command line (My.Application is one per
+    ''' thread), in place of the test runner's own arguments.
+    ''' </summary>
+    Sub SetCommandLine(form As Form, ParamArray args As String())
+        Dim app = form.GetType().Assembly.GetTypes().Single(Function(t) t.Name = "MyProject") _
+            .GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(args))
+    End Sub
+
     Function FindControl(Of T As Control)(form As Form, name As String) As T
         Return DirectCast(form.Controls.Find(name, True).Single(), T)
     End Function

@@ -1,0 +1,92 @@
+''' <summary>
+''' 007 BuldozerConfigurator: applies a quality preset to the viewer's folder (buldozer.cfg), to
+''' Object Builder (registry) and to Terrain Builder (its .opt file), from the window or with /noui.
+''' </summary>
+Public Class BuldozerConfiguratorTests
+    Private Const ToolsKey As String = "Software\Bohemia Interactive\arma 3 tools"
+    Private Const ViewerKey As String = "Software\Bohemia Interactive\Object Builder\CConfig"
+
+    ''' <summary>
+    ''' The suite's install folder (registered as the installer does) with Terrain Builder's options,
+    ''' and a project folder holding the viewer, chosen in settings.ini.
+    ''' </summary>
+    Private Shared Function Prepare(dir As TempDir) As String
+        Dim tools = Path.Combine(dir.Path, "tools")
+        Dim project = Path.Combine(dir.Path, "project")
+        dir.File("tools/TerrainBuilder/TerrainBuilder.opt", "<options><exeFilePath/><launchCommand/></options>")
+        dir.File("tools/settings.ini", "[P_Drive]" & vbLf & "P_DriveUser=1" & vbLf & "P_DrivePath=" & project & vbLf)
+        dir.File("project/buldozer.exe")
+        Directory.CreateDirectory(Path.Combine(dir.Path, "cwd"))
+        Using k = Registry.CurrentUser.CreateSubKey(ToolsKey)
+            ' Mono's value names are case-sensitive; Windows reads "Path" and "path" alike.
+            k.SetValue("path", tools)
+            k.SetValue("Path", tools)
+        End Using
+        Return tools
+    End Function
+
+    Private Shared Sub CleanRegistry()
+        Registry.CurrentUser.DeleteSubKeyTree(ToolsKey, False)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Bohemia Interactive\Object Builder", False)
+    End Sub
+
+    Private Shared Function OptValue(tools As String, element As String) As String
+        Dim doc = XDocument.Load(Path.Combine(tools, "TerrainBuilder", "TerrainBuilder.opt"))
+        Return doc.Descendants(element).Single().Value
+    End Function
+
+    <Fact>
+    Public Sub Save_AppliesTheChosenPresetFromTheWindow()
+        Dim installDir = LibCommon.Config.InstallDir
+        Using dir As New TempDir
+            Try
+                Dim tools = Prepare(dir)
+                LibCommon.Config.InstallDir = tools
+                Dim messages As List(Of String) = Nothing
+                InDirectory(Path.Combine(dir.Path, "cwd"), Sub() OnWindowThread(
+                    Sub()
+                        Using form As New BuldozerConfigurator.Main, closer As New DialogCloser(form)
+                            SetCommandLine(form)
+                            form.Show()
+                            FindControl(Of RadioButton)(form, "opt_low").Checked = True
+                            FindControl(Of Button)(form, "btn_save").PerformClick()
+                            messages = closer.Texts
+                        End Using
+                    End Sub))
+
+                Assert.Equal({": Buldozer configuration applied."}, messages.Select(Function(m) m.Substring(m.IndexOf(":"c))))
+                Assert.Contains("preset=""Low"";", File.ReadAllText(Path.Combine(dir.Path, "project", "buldozer.cfg")))
+                Dim viewer = CStr(ReadValue(Registry.CurrentUser, ViewerKey, "%External Viewer"))
+                Assert.StartsWith("P:\buldozer.exe  -buldozer -name=Buldozer", viewer)
+                Assert.EndsWith(" -cfg=buldozer.cfg ", viewer)
+                Assert.Equal(tools & "\ObjectBuilder", ReadValue(Registry.CurrentUser, ViewerKey, "\DLL Folder"))
+                Assert.Equal("P:\Buldozer.exe", OptValue(tools, "exeFilePath"))
+                Assert.StartsWith("-buldozer -name=Buldozer -window", OptValue(tools, "launchCommand"))
+            Finally
+                LibCommon.Config.InstallDir = installDir
+                CleanRegistry()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoUi_AppliesTheDefaultPresetWithoutAWindow()
+        Using dir As New TempDir
+            Try
+                Dim tools = Prepare(dir)
+                Dim project = Path.Combine(dir.Path, "project")
+
+                RunProgram(Path.Combine(BinDir, "BuldozerConfigurator.exe"), Path.Combine(dir.Path, "cwd"), "/noui", "/apex", project)
+
+                Assert.Contains("preset=""Default"";", File.ReadAllText(Path.Combine(project, "buldozer.cfg")))
+                Dim viewer = CStr(ReadValue(Registry.CurrentUser, ViewerKey, "%External Viewer"))
+                Assert.StartsWith("P:\buldozer.exe ", viewer)
+                Assert.EndsWith(" -cfg=buldozer.cfg  -disableSteam -worldCfg=Tanoa -dta=A3", viewer)
+                Assert.Equal(tools & "\ObjectBuilder", ReadValue(Registry.CurrentUser, ViewerKey, "\DLL Folder"))
+                Assert.EndsWith("-showScriptErrors  -disableSteam -worldCfg=Tanoa -dta=A3", OptValue(tools, "launchCommand"))
+            Finally
+                CleanRegistry()
+            End Try
+        End Using
+    End Sub
+End Class
