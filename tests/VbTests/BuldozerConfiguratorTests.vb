@@ -70,6 +70,37 @@ Public Class BuldozerConfiguratorTests
     End Sub
 
     <Fact>
+    Public Sub Save_WithUseGamePath_TargetsTheRegisteredGameFolder()
+        Const GameKey As String = "SOFTWARE\Bohemia Interactive\Arma 3"
+        Dim installDir = LibCommon.Config.InstallDir
+        Using dir As New TempDir
+            Try
+                Dim tools = Prepare(dir)
+                LibCommon.Config.InstallDir = tools
+                Dim game = Path.GetDirectoryName(dir.File("game/arma3.exe"))
+                Using k = Registry.LocalMachine.CreateSubKey(GameKey) : k.SetValue("main", game) : End Using
+                InDirectory(Path.Combine(dir.Path, "cwd"), Sub() OnWindowThread(
+                    Sub()
+                        Using form As New BuldozerConfigurator.Main, closer As New DialogCloser(form)
+                            SetCommandLine(form)
+                            form.Show()
+                            FindControl(Of CheckBox)(form, "UseGamePath").Checked = True
+                            FindControl(Of Button)(form, "btn_save").PerformClick()
+                        End Using
+                    End Sub))
+
+                Assert.True(File.Exists(Path.Combine(game, "buldozer.cfg")))
+                Assert.StartsWith(game & "\arma3.exe  -buldozer", CStr(ReadValue(Registry.CurrentUser, ViewerKey, "%External Viewer")))
+                Assert.Equal(Path.Combine(game, "arma3.exe"), OptValue(tools, "exeFilePath"))
+            Finally
+                LibCommon.Config.InstallDir = installDir
+                Registry.LocalMachine.DeleteSubKeyTree(GameKey, False)
+                CleanRegistry()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NoUi_AppliesTheDefaultPresetWithoutAWindow()
         Using dir As New TempDir
             Try
