@@ -1,7 +1,7 @@
 ''' <summary>
-''' Settings shared by the suite's VB tools.
+''' Settings shared by the suite's VB tools (partial: other files add their members).
 ''' </summary>
-Public Class configuration
+Partial Public Class configuration
     ''' <summary>
     ''' The folder of the running program, ending with a separator ("C:\Tools\"), so that a relative
     ''' tool path can be added to it either directly or after another "\".

@@ -107,7 +107,8 @@ Public Class BuldozerConfiguratorTests
                 Dim tools = Prepare(dir)
                 Dim project = Path.Combine(dir.Path, "project")
 
-                RunProgram(Path.Combine(BinDir, "BuldozerConfigurator.exe"), Path.Combine(dir.Path, "cwd"), "/noui", "/apex", project)
+                ' With the switches LibCommon's Tools.BuldozerConfigurator.ApplyDefault passes.
+                RunProgram(Path.Combine(BinDir, "BuldozerConfigurator.exe"), Path.Combine(dir.Path, "cwd"), "/APEX", "/NoUI", project)
 
                 Assert.Contains("preset=""Default"";", File.ReadAllText(Path.Combine(project, "buldozer.cfg")))
                 Dim viewer = CStr(ReadValue(Registry.CurrentUser, ViewerKey, "%External Viewer"))
