@@ -41,12 +41,16 @@ Public Class BuldozerConfiguratorTests
         Using dir As New TempDir
             Try
                 Dim tools = Prepare(dir)
-                LibCommon.Config.InstallDir = tools
+                ' No tools key: both editors are then found under LibCommon's install folder, which
+                ' is set once the form is made, as Load's initialisation of LibCommon does.
+                Registry.CurrentUser.DeleteSubKeyTree(ToolsKey)
+                LibCommon.Main.Init("BuldozerConfigurator")
                 Dim messages As List(Of String) = Nothing
                 InDirectory(Path.Combine(dir.Path, "cwd"), Sub() OnWindowThread(
                     Sub()
                         Using form As New BuldozerConfigurator.Main, closer As New DialogCloser(form)
                             SetCommandLine(form)
+                            LibCommon.Config.InstallDir = tools
                             form.Show()
                             FindControl(Of RadioButton)(form, "opt_low").Checked = True
                             FindControl(Of Button)(form, "btn_save").PerformClick()
