@@ -32,7 +32,7 @@ namespace imageToPAA
             {
                 this._currentTga = formMain.CurrentTGA;
                 dataDimensions.Text = String.Format("X={0} ; Y={1}", this._currentTga.Header.Width, this._currentTga.Header.Height);
-                if (this._currentImage.HasValidDimensions())
+                if (this._currentTga.Header.HasValidDimensions())
                 {
                     dataSizeInfo.Text = "The image size appears to be valid.";
                 }

@@ -106,7 +106,7 @@ namespace imageToPAA
 
         private void SetText(string text)
         {
-            Program.AttachDebugConsole();
+            AppendStatus(text + Environment.NewLine);
         }
 
         /// <summary>
