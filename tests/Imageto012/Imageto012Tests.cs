@@ -147,5 +147,228 @@ namespace Tests.Imageto012
                 Assert.Equal("File list checked.", Get<Label>(form, "textStatus").Text);
             }
         }
+
+        [Fact]
+        public void ProcessFiles_ConvertsEachCheckedFile_IntoTheChosenFolder()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                string source = program.Image("rock_co.png", 4, 4);
+                string skipped = program.Image("skip_co.png", 4, 4);
+                string dest = Path.Combine(program.Temp, "out");
+                Directory.CreateDirectory(dest);
+                form.AddFile(source);
+                form.AddFile(skipped);
+                Table(form).Items[1].Checked = false;
+                Get<CheckBox>(form, "optDest").Checked = true;
+                Get<TextBox>(form, "optDestDir").Text = dest;
+                Pump(300);
+
+                var dialogs = new Imageto012Dialogs(Imageto012Dialogs.Answer("Yes"));
+                using (dialogs)
+                    Click(form, "btnValidate");
+
+                Assert.Equal("Process the selection files?", dialogs.Captions.Single());
+                Assert.StartsWith("PAA stand-in rock_co.png", File.ReadAllText(Path.Combine(dest, "rock_co.paa")));
+                Assert.False(File.Exists(Path.ChangeExtension(source, ".paa")));
+                Assert.False(File.Exists(Path.Combine(dest, "skip_co.paa")));
+                Assert.Equal(formMain.foregroundProceededOK, Table(form).Items[0].SubItems[0].ForeColor);
+                Assert.False(Table(form).Items[0].Checked);
+                Assert.Equal("1 file(s) converted successfully", Get<Label>(form, "textStatus").Text);
+                Assert.Equal("&Process files", Get<Button>(form, "btnValidate").Text);
+            }
+        }
+
+        [Fact]
+        public void ProcessFiles_SecondClickCancelsAfterTheCurrentFile_NoAsksNothing()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                foreach (string name in new[] { "a_co.png", "b_co.png", "c_co.png" })
+                    form.AddFile(program.Image(name, 4, 4));
+                Pump(300);
+
+                using (new Imageto012Dialogs(Imageto012Dialogs.Answer("No")))
+                    Click(form, "btnValidate");
+                Assert.Empty(Directory.GetFiles(program.Temp, "*.paa"));
+
+                var cancel = new System.Windows.Forms.Timer { Interval = 10 };
+                cancel.Tick += (s, e) => { cancel.Stop(); Click(form, "btnValidate"); };
+                using (cancel)
+                using (new Imageto012Dialogs(f => { Imageto012Dialogs.Answer("Yes")(f); cancel.Start(); }))
+                    Click(form, "btnValidate");
+
+                Assert.Equal(new[] { "a_co.paa" }, Directory.GetFiles(program.Temp, "*.paa").Select(Path.GetFileName));
+                Assert.Contains("Cancellation requested", Get<RichTextBox>(form, "stdoutBox").Text);
+                Assert.Contains("User cancel", Get<RichTextBox>(form, "stdoutBox").Text);
+            }
+        }
+
+        [Fact]
+        public void ProcessFiles_FailedMoveAndMissingSource_AreMarkedFailed()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                string dest = Path.Combine(program.Temp, "out");
+                Directory.CreateDirectory(Path.Combine(dest, "blocked_co.paa"));
+                form.AddFile(program.Image("blocked_co.png", 4, 4));
+                form.AddFile(program.Image("gone_co.png", 4, 4));
+                File.Delete(Path.Combine(program.Temp, "gone_co.png"));
+                Get<CheckBox>(form, "optDest").Checked = true;
+                Get<TextBox>(form, "optDestDir").Text = dest;
+                Pump(300);
+
+                using (new Imageto012Dialogs(Imageto012Dialogs.Answer("Yes")))
+                    Click(form, "btnValidate");
+
+                string log = Get<RichTextBox>(form, "stdoutBox").Text;
+                Assert.Contains("Failled to move: " + Path.Combine(program.Temp, "blocked_co.png"), log);
+                Assert.Contains("Fail to process gone_co - Missing file", log);
+                Assert.Contains("Failed to convert 2 file(s)", log);
+                Assert.False(config.AttachedConsole);
+                Assert.All(Table(form).Items.Cast<ListViewItem>(), i => Assert.Equal(formMain.foregroundProceededNOK, i.SubItems[0].ForeColor));
+            }
+        }
+
+        [Fact]
+        public void Details_ShowsSizesAndPreview_OpensFolderAndTexView()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                string tga = program.Image("wall_co.tga", 64, 32);
+                form.AddFile(tga);
+                string explorerLog = Path.Combine(Folder, "explorer.log"), texViewLog = Path.Combine(Install, "TexView2", "TexView.log");
+                File.Delete(explorerLog);
+                File.Delete(texViewLog);
+                ListView table = Table(form);
+                table.Items[0].Focused = true;
+                Rectangle row = table.Items[0].Bounds;
+
+                Raise(table, "OnMouseClick", new MouseEventArgs(MouseButtons.Right, 1, row.X + 5, row.Y + row.Height / 2, 0));
+                Assert.Equal("x=64; y=32", Get<ContextMenuStrip>(form, "fileTableContextMenu").Items[1].Text);
+
+                string size = null, dimensions = null;
+                Image preview = null;
+                using (new Imageto012Dialogs(details =>
+                {
+                    size = Get<Label>(details, "dataSizeInfo").Text;
+                    dimensions = Get<Label>(details, "dataDimensions").Text;
+                    preview = Get<PictureBox>(details, "dataPreview").Image;
+                    Click(details, "browse");
+                    Raise(Get<PictureBox>(details, "dataPreview"), "OnClick", EventArgs.Empty);
+                    Click(details, "btnClose");
+                }))
+                    Click(form, "showDetailsToolStripMenuItem");
+                Get<ContextMenuStrip>(form, "fileTableContextMenu").Close();
+
+                Assert.Equal("The image size appears to be valid.", size);
+                Assert.Equal("X=64 ; Y=32", dimensions);
+                Assert.Equal(new Size(64, 32), preview.Size);
+                Assert.Equal(new[] { program.Temp + " select wall_co.tga" }, Log(explorerLog));
+                Assert.Equal(new[] { tga }, Log(texViewLog));
+
+                Click(form, "openWithTexViewToolStripMenuItem");
+                Assert.Equal(new[] { tga, tga }, Log(texViewLog));
+            }
+        }
+
+        [Fact]
+        public void Details_OfATextureOfOtherSizes_NamesTheBadSides()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                form.AddFile(program.Image("odd_co.png", 48, 32));
+                ListView table = Table(form);
+                table.Items[0].Focused = true;
+                Rectangle row = table.Items[0].Bounds;
+                Raise(table, "OnMouseClick", new MouseEventArgs(MouseButtons.Right, 1, row.X + 5, row.Y + row.Height / 2, 0));
+                Assert.Equal("Conversion may not work!", Get<ContextMenuStrip>(form, "fileTableContextMenu").Items[1].ToolTipText);
+                Assert.Equal(formMain.foregroundUNK, table.Items[0].ForeColor);
+
+                string size = null;
+                using (new Imageto012Dialogs(details => { size = Get<Label>(details, "dataSizeInfo").Text; Click(details, "btnClose"); }))
+                    Click(form, "showDetailsToolStripMenuItem");
+                Get<ContextMenuStrip>(form, "fileTableContextMenu").Close();
+
+                Assert.Equal("X: 48 is not a power of 2.  You may convert it manually with TexView.", size);
+            }
+        }
+
+        [Fact]
+        public void NamingHelp_ListsEverySuffixTheChartChecks()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                string help = null;
+                var dialogs = new Imageto012Dialogs(info => { help = Get<RichTextBox>(info, "RichTextBox3").Text; Click(info, "quit_help"); });
+                using (dialogs)
+                    Click(form, "btnInfo");
+
+                Assert.Equal("Texture naming conventions", dialogs.Captions.Single());
+                Assert.All(config.NamingConvSuffixes, suffix => Assert.Contains(suffix, help));
+            }
+        }
+
+        [Fact]
+        public void Options_AreKeptInTheRegistryBetweenRuns()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain first = program.Open();
+                Assert.True(Get<CheckBox>(first, "optOverride").Checked);
+                foreach (string option in new[] { "optSubDirs", "optDest", "optCheckName", "optJPG", "optPNG", "optTGA" })
+                    Get<CheckBox>(first, option).Checked = true;
+                Get<CheckBox>(first, "optOverride").Checked = false;
+                Get<TextBox>(first, "optDestDir").Text = program.Temp;
+                Get<TextBox>(first, "optDestDir").Text = Path.Combine(program.Temp, "missing");
+                first.Close();
+
+                formMain second = program.Open();
+                foreach (string option in new[] { "optSubDirs", "optDest", "optCheckName", "optJPG", "optPNG", "optTGA" })
+                    Assert.True(Get<CheckBox>(second, option).Checked, option);
+                Assert.False(Get<CheckBox>(second, "optOverride").Checked);
+                Assert.Equal(program.Temp, Get<TextBox>(second, "optDestDir").Text);
+                Assert.Equal(formMain.foregroundNOK, Get<TextBox>(first, "optDestDir").ForeColor);
+            }
+        }
+
+        [Fact]
+        public void StartUp_WarnsWithoutTheMachineKey_AndClosesWithoutTheConverter()
+        {
+            using (var program = new Imageto012Program())
+            {
+                Registry.LocalMachine.DeleteSubKeyTree(@"Software\TelviRix", false);
+                var dialogs = new Imageto012Dialogs(Imageto012Dialogs.Answer("OK"));
+                using (dialogs)
+                    Assert.False(config.check());
+                Assert.Equal(new[] { "Cannot start" }, dialogs.Captions);
+
+                Registry.LocalMachine.CreateSubKey(@"Software\TelviRix").Dispose();
+                try
+                {
+                    Assert.True(config.check());
+                }
+                finally
+                {
+                    Registry.LocalMachine.DeleteSubKeyTree(@"Software\TelviRix", false);
+                }
+            }
+
+            using (var program = new Imageto012Program(Path.GetTempPath()))
+            {
+                var dialogs = new Imageto012Dialogs(Imageto012Dialogs.Answer("No"));
+                formMain form;
+                using (dialogs)
+                    form = program.Open();
+                Assert.Equal(new[] { "Cannot start" }, dialogs.Captions);
+                Assert.True(form.IsDisposed);
+            }
+        }
     }
 }
