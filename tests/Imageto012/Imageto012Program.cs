@@ -87,9 +87,8 @@ namespace Tests.Imageto012
         /// <summary>Raises a control's event the way a user's input does, through its protected On... method.</summary>
         internal static void Raise(Control control, string onEvent, EventArgs e)
         {
-            typeof(Control).Assembly.GetTypes().Where(t => t.IsAssignableFrom(control.GetType()))
-                .Select(t => t.GetMethod(onEvent, BindingFlags.Instance | BindingFlags.NonPublic, null, new[] { e.GetType() }, null))
-                .First(m => m != null).Invoke(control, new object[] { e });
+            control.GetType().GetMethod(onEvent, BindingFlags.Instance | BindingFlags.NonPublic, null, new[] { e.GetType() }, null)
+                .Invoke(control, new object[] { e });
         }
 
         internal static ListView Table(formMain form) => Get<ListView>(form, "fileTable");
