@@ -1,12 +1,12 @@
-// Stand-in for TexView, the texture viewer the launcher (004) starts from its ImageToPAA folder. It records
-// its working folder and arguments in TexView.log beside itself and exits 0.
+// Stand-in for the suite's texture viewer (TexView.exe), a window program that shows the texture it is given.
+// Here it records each file it is asked to open in TexView.log beside it and exits 0, or 1 when the file is missing.
 using System;
 using System.IO;
 
 static class Program {
     static int Main(string[] args) {
-        File.AppendAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TexView.log"),
-            Environment.CurrentDirectory + "|" + string.Join(" ", args) + Environment.NewLine);
-        return 0;
+        var file = string.Join(" ", args).Trim().Trim('"');
+        File.AppendAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TexView.log"), file + Environment.NewLine);
+        return File.Exists(file) ? 0 : 1;
     }
 }
