@@ -26,6 +26,7 @@ namespace Publisher.Views
 
         public void EnterPbo()
         {
+            PublisherViewModel.SelectContentFolderCommand.Execute(null);
         }
 
         public PublisherMetadata()
