@@ -110,10 +110,11 @@ namespace Tests.Publisher014
         }
 
         [Fact]
-        public void PublishedListChanged_KeepsAnItemWithUnpublishedEdits()
+        public void PublishedListChanged_KeepsAnItemWithUnpublishedEdits_AndRenewsTheOthers()
         {
             _vm.Init();
             var untouched = _vm.Items[0];
+            untouched.PublishedPreviewPath = File("preview.png");
             var edited = _vm.Items[1];
             edited.Description = "not yet sent";
             _vm.SelectedListItem = edited;
