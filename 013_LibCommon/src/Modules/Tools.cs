@@ -35,7 +35,7 @@ namespace LibCommon.Modules {
             // path. The runas verb only takes effect through the shell.
             var startInfo = new ProcessStartInfo {
                 Verb = (elevation) ? "runas" : "",
-                FileName = File.Exists(fileName) ? fileName : Path.Combine(workingDir, fileName),
+                FileName = File.Exists(fileName) ? fileName : $"{workingDir}{Path.DirectorySeparatorChar}{fileName}",
                 WorkingDirectory = workingDir,
                 Arguments = string.Join(" ", args),
                 RedirectStandardOutput = redirectStdOut,
