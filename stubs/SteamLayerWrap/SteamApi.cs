@@ -40,7 +40,15 @@ namespace SteamLayerWrap
         public List<string> Tags { get; set; }
         public int Visibility { get; set; }
         public ulong AuthorId { get; set; }
+        /// <summary>
+        /// The author's name (014's dependency list); the store knows only the signed-in user's.
+        /// </summary>
+        public string Author { get; set; }
         public ulong FileSize { get; set; }
+        /// <summary>
+        /// The handle of the item's preview image (previews/handle); 0 when it has none.
+        /// </summary>
+        public ulong PrevfileHandle { get; set; }
     }
 
     public class AuthorNameServiceWrap
@@ -219,7 +227,9 @@ namespace SteamLayerWrap
                 Tags = values.TryGetValue("tags", out value) ? value.Split(',').Select(t => t.Trim()).Where(t => t.Length > 0).ToList() : new List<string>(),
                 Visibility = values.TryGetValue("visibility", out value) ? int.Parse(value) : PublishedVisibility.Public,
                 AuthorId = values.TryGetValue("author", out value) ? ulong.Parse(value) : 0,
+                Author = values.TryGetValue("author", out value) && value == store.Account()["id"] ? store.Account()["name"] : null,
                 FileSize = store.ContentSize(id),
+                PrevfileHandle = values.TryGetValue("preview", out value) ? ulong.Parse(value) : 0,
             };
         }
     }
@@ -323,6 +333,14 @@ namespace SteamLayerWrap
                 values["title"] = desc.Name ?? "";
                 values["description"] = desc.Desc ?? "";
                 values["visibility"] = desc.Visibility.ToString();
+            }
+            if (!string.IsNullOrEmpty(desc.PrevFile) && File.Exists(desc.PrevFile))
+            {
+                // Each uploaded preview gets a handle of its own, as a new file would.
+                var handle = (ulong)DateTime.UtcNow.Ticks;
+                Directory.CreateDirectory(Path.Combine(_store.Root, "previews"));
+                File.Copy(desc.PrevFile, Path.Combine(_store.Root, "previews", handle.ToString()), true);
+                values["preview"] = handle.ToString();
             }
             _store.Write(id, values);
             _store.Upload(id, desc.ContentPath, desc.ChangeNotes);
