@@ -16,17 +16,21 @@ namespace Utils
             return null;
         }
 
-        public static string ValidateAbsoluteDirectory(string path, bool mustExist, string prefix = "")
+        /// <summary>An optional value may stay empty (unset); once set, it must exist.</summary>
+        public static string ValidateAbsoluteDirectory(string path, bool optional, string prefix = "")
         {
+            if (optional && string.IsNullOrEmpty(path)) return null;
             var result = ValidateAbsolutePath(path, prefix);
-            if (result == null && mustExist && !Directory.Exists(path)) result = prefix + "the directory does not exist.";
+            if (result == null && optional && !Directory.Exists(path)) result = prefix + "the directory does not exist.";
             return result;
         }
 
-        public static string ValidateAbsoluteFile(string path, bool mustExist, string prefix = "")
+        /// <summary>An optional value may stay empty (unset); once set, it must exist.</summary>
+        public static string ValidateAbsoluteFile(string path, bool optional, string prefix = "")
         {
+            if (optional && string.IsNullOrEmpty(path)) return null;
             var result = ValidateAbsolutePath(path, prefix);
-            if (result == null && mustExist && !File.Exists(path)) result = prefix + "the file does not exist.";
+            if (result == null && optional && !File.Exists(path)) result = prefix + "the file does not exist.";
             return result;
         }
 

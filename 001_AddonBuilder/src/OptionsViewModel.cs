@@ -77,12 +77,8 @@ namespace AddonBuilder
         /// </summary>
         private readonly NotifyingProperty<ulong?> AppIdProperty = N.Create<ulong?>(nameof(AppIdProperty), null);
 
-        /// <summary>
-        /// The notification name is the literal "FileBankExludeFilePath" and does not match the
-        /// FileBankExcludeFilePath property name.
-        /// </summary>
         private readonly NotifyingProperty<ValueWithDefaultViewModel<string>> FileBankExcludeFilePathProperty = N.Create(
-            "FileBankExludeFilePath",
+            nameof(FileBankExcludeFilePath),
             new ValueWithDefaultViewModel<string>());
         #endregion
         #region Constructors
@@ -306,8 +302,7 @@ namespace AddonBuilder
             // named exclude.lst.
             var dir_path = Path.GetDirectoryName(steamInstallPath + section.DefaultFileBankExe);
             FileBankExcludeFilePath.DefaultValue = dir_path + Path.DirectorySeparatorChar + "exclude.lst";
-            // Value is set after DefaultValue here, unlike the other properties; Save never writes
-            // FileBankExcludeFilePath, so changes to it are not persisted.
+            // Value is set after DefaultValue here, unlike the other properties.
             FileBankExcludeFilePath.Value = Properties.Settings.Default.ExcludeFilePath;
 
             this.AddonPrefix = Properties.Settings.Default.AddonPrefix;
@@ -346,6 +341,9 @@ namespace AddonBuilder
 
             Properties.Settings.Default.UseFileBankDefault = FileBankExecutablePath.IsDefault;
             Properties.Settings.Default.FilebankExePath = FileBankExecutablePath.Value;
+
+            Properties.Settings.Default.UseDefaultExludeFilePath = FileBankExcludeFilePath.IsDefault;
+            Properties.Settings.Default.ExcludeFilePath = FileBankExcludeFilePath.Value;
 
             Properties.Settings.Default.AddonPrefix = AddonPrefix;
 

@@ -129,9 +129,8 @@ namespace AddonBuilder
                 // if is public key signature created, check if the file exists 
                 if (config.CreateSignature)
                 {
-                    // ChangeExtension with "" leaves a trailing dot, so the result is "name." plus
-                    // the sign extension; for example, "a.pbo" becomes "a." + ext.
-                    var publicKeyDestFilename = Path.ChangeExtension(destFilename, "") + config.GetSignFileExtension();
+                    // The name Builder gives the signature: "a.pbo" becomes "a.pbo" + ext.
+                    var publicKeyDestFilename = destFilename + config.GetSignFileExtension();
 
                     // dssignfile does not allow an easy way to create a private key with given name
                     // therefore we make a check for the public key and delete it
