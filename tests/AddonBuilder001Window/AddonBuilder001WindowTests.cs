@@ -68,6 +68,17 @@ namespace Tests.AddonBuilder001Window {
         }
 
         [Fact]
+        public void OptionalPathsMayStayEmptyButMustExistOnceSet() {
+            // The options' project folder and private key are optional; the source folder is not.
+            Assert.Null(Utils.ValidationFunctions.ValidateAbsoluteDirectory("", true));
+            Assert.Null(Utils.ValidationFunctions.ValidateAbsoluteFile(null, true));
+            Assert.Null(Utils.ValidationFunctions.ValidateAbsoluteDirectory(root, true));
+            Assert.Equal("the directory does not exist.", Utils.ValidationFunctions.ValidateAbsoluteDirectory(Path.Combine(root, "no"), true));
+            Assert.Equal("the file does not exist.", Utils.ValidationFunctions.ValidateAbsoluteFile(root, true));
+            Assert.Equal("the path is not absolute.", Utils.ValidationFunctions.ValidateAbsoluteFile("key.biprivatekey", true));
+        }
+
+        [Fact]
         public void WindowResourcesAndSettingsHoldWhatTheCodeReadsByKey() {
             var baml = ReadBaml();
             var keys = typeof(Strings).GetProperties(BindingFlags.Public | BindingFlags.Static).Select(p => p.Name)
