@@ -169,12 +169,12 @@ Module Init
                     ' The message always starts at the fourth argument (index 3), whichever
                     ' switches fill the first three. With 5 arguments, "Hello" and "world" give
                     ' "Hello world " with a trailing space. With exactly 4, the single argument is
-                    ' trimmed.
+                    ' trimmed; with 3 the message is empty.
                     If My.Application.CommandLineArgs.Count > 4 Then
                         For i = 3 To My.Application.CommandLineArgs.Count - 1
                             sMsg &= String.Format("{0} ", My.Application.CommandLineArgs.Item(i))
                         Next
-                    Else
+                    ElseIf My.Application.CommandLineArgs.Count = 4 Then
                         sMsg &= My.Application.CommandLineArgs.Item(3).Trim
                     End If
 
@@ -209,7 +209,7 @@ Module Init
                 SharedResources.MessageBox.Show(sMsg & _fileName, "Arma3Tools: " & _toolname)
             End If
 
-            LibCommon.Modules.Tools.StartProcess("FSMEditor.exe", LibCommon.Config.InstallDir & "\FSMEditor", {_fileName}, False, False, False, 0, True)
+            LibCommon.Modules.Tools.StartProcess("FSMEditor.exe", LibCommon.Config.InstallDir & "\FSMEditor", {"""" & _fileName & """"}, False, False, False, 0, True)
         End If
 
     End Sub
