@@ -81,6 +81,7 @@ Class commandLine
         SetText("New ProcessThread")
 
         For Each t As ProcessThread In _process.Threads
+            If t Is Nothing Then Continue For
             SetText("ProcessThread.id is " + t.Id.ToString())
             SetText("ProcessThread.state = " + t.ThreadState.ToString())
             SetText("ProcessThread.priority = " + t.CurrentPriority.ToString())

@@ -110,10 +110,10 @@ Public Class update_game
         l_step.Text = "Starting"
         Dim authentifier As String = ""
         If main.v_steam_guard.Length > 3 Then
-            authentifier = " +set_steam_guard_code" & main.v_steam_guard & " "
+            authentifier = " +set_steam_guard_code " & main.v_steam_guard & " "
         End If
         Dim params As String = ""
-        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """ +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
+        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """" & authentifier & " +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
         If setting_Branch = main.Branch.Development Then
             params &= "-beta development "
         ElseIf setting_Branch = main.Branch.Legacy Then
@@ -125,7 +125,7 @@ Public Class update_game
             params &= " validate"
         End If
         ' +quit makes steamcmd exit when it is done, which raises Exited and so calls endUpdate.
-        params &= " +logoff + logout +quit now"
+        params &= " +logoff +quit"
         _process.StartInfo.Arguments = params
         SetText("Parameters validated")
         ' Redirecting the streams requires UseShellExecute to be False. Stdin is redirected so
@@ -138,6 +138,8 @@ Public Class update_game
         _process.StartInfo.CreateNoWindow = True
         ' Without this the Exited handler is never raised.
         _process.EnableRaisingEvents = True
+        ' Output lines and the exit are handled on the window's thread, which owns the controls and dialogs.
+        _process.SynchronizingObject = Me
         AddHandler _process.OutputDataReceived, AddressOf GotData
         AddHandler _process.Exited, AddressOf endUpdate
         SetText("Delegate to the subsystem")
@@ -145,6 +147,7 @@ Public Class update_game
         _process.Start()
         SetText("New ProcessThread")
         For Each procThread As ProcessThread In _process.Threads
+            If procThread Is Nothing Then Continue For
             SetText("ProcessThread.id is " & procThread.Id.ToString)
             SetText("ProcessThread.state = " & procThread.ThreadState.ToString)
             SetText("ProcessThread.priority = " & procThread.CurrentPriority.ToString)
@@ -529,7 +532,7 @@ Public Class update_game
                 exitCodeOfProcess = -1
             End Try
 
-            SetText(Format("Result code is: {0}", exitCodeOfProcess))
+            SetText(String.Format("Result code is: {0}", exitCodeOfProcess))
             hasEnded = True
             ' The manifest merge, the branch file and the helper copy happen only if no error line
             ' was seen.
@@ -578,8 +581,7 @@ Public Class update_game
                 logger.Debug("Trying to install Arma3GU")
                 Dim arguments As String = "copy /Y /B /V /L """ & arma3GU_exe & """ """ & arma3GU_a3path & """"
                 logger.Debug(arguments)
-                ' Waits at most 3000 ms for the copy and then carries on either way.
-                Shell("cmd.exe /c """ & arguments, AppWinStyle.Hide, True, 3000)
+                My.Computer.FileSystem.CopyFile(arma3GU_exe, arma3GU_a3path, True)
                 logger.Debug("Arma3GU installed")
             Else
                 MsgBox("Cannot find Arma3GU.exe in GameUpdater directory." & Environment.NewLine & arma3GU_exe, MsgBoxStyle.Critical)
@@ -622,15 +624,15 @@ Public Class update_game
         Try
             ' The search is recursive under the game folder.
             Dim ListFilesManifest() As String = Directory.GetFiles(pathToA3Dev, "appmanifest_107410.acf", SearchOption.AllDirectories)
-            SetText(Format("manifest(s): {0}", ListFilesManifest.Length))
+            SetText(String.Format("manifest(s): {0}", ListFilesManifest.Length))
             For Each foundFile As String In ListFilesManifest
-                SetText(Format("Manifest: {0}", foundFile))
+                SetText(String.Format("Manifest: {0}", foundFile))
                 ' Every match is copied to the same target, so when there are several manifests
                 ' the last one enumerated is what remains.
                 FileCopy(foundFile, pathToA3Dev & "\appManifest.acf")
             Next
         Catch ex As Exception
-            SetText(Format("The process failed: {0}", ex.ToString))
+            SetText(String.Format("The process failed: {0}", ex.ToString))
         End Try
     End Sub
 

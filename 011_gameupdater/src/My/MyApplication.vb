@@ -10,6 +10,16 @@ Namespace My
         <DllImport("kernel32.dll", EntryPoint:="AllocConsole", CharSet:=CharSet.Auto, SetLastError:=True)>
         Private Shared Function AllocConsole() As Boolean
         End Function
+        ''' <summary>
+        ''' AllocConsole where kernel32 is (Windows); elsewhere the program keeps the console it was started from.
+        ''' </summary>
+        Private Shared Function OpenConsole() As Boolean
+            Try
+                Return AllocConsole()
+            Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+                Return False
+            End Try
+        End Function
         Private ReadOnly logger As ILog = LogManager.GetLogger("default")
         Public Sub startup_sub() Handles Me.Startup
             logger.Debug("=====================================================================")
@@ -17,7 +27,7 @@ Namespace My
             ' The Select is lazy, so AllocConsole runs only because this loop enumerates it, once
             ' per argument starting with "-debug" in any case. A later call fails once the process
             ' already has a console, and the Boolean result is ignored.
-            For Each argument As Boolean In My.Application.CommandLineArgs.Where(Function(arg) arg.ToLower.StartsWith("-debug")).Select(Function(arg) AllocConsole())
+            For Each argument As Boolean In My.Application.CommandLineArgs.Where(Function(arg) arg.ToLower.StartsWith("-debug")).Select(Function(arg) OpenConsole())
                 init.vars.debug = True
                 logger.Debug("Switched to debug mode")
             Next
