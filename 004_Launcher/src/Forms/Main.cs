@@ -212,6 +212,7 @@ namespace Launcher.Forms
             {
                 return;
             }
+            _statusWorkdrive = _statusWorkbench = false;
 
             // The tooltip is built in stages. It starts as "not mounted", becomes "configuration
             // seems incorrect" once the root exists, and is replaced by the comparison result only
@@ -501,8 +502,8 @@ namespace Launcher.Forms
         private void generalBinMakeRulesToolStripMenuItem_Click(object sender, EventArgs e)
         {
             Launcher.Helpers.Tools.Installer i = new Launcher.Helpers.Tools.Installer();
-            i.BinMakeRules();
-            new DialogBox(null, @"The ruleset for BinMake has been generated.");
+            if(i.BinMakeRules())
+                new DialogBox(null, @"The ruleset for BinMake has been generated.");
         }
         // =====================================================================
         private void exportSettingsToolStripMenuItem_Click(object sender, EventArgs e)

@@ -3,8 +3,7 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using LibCommon.Extension_methods;
-using LibCommon.Hooking;
-using LibCommon.Logger;
+using static LibCommon.Logger;
 using LibCommon.Helpers;
 
 namespace Launcher.Helpers
@@ -25,14 +24,15 @@ namespace Launcher.Helpers
                 CheckBeforeRun = false;
             }
 
-            internal void BinMakeRules()
+            /// <summary>True once the installer has run and exited with 0.</summary>
+            internal bool BinMakeRules()
             {
                 Args = new[] {
                     "/binMakeRules",
                     $"/parent=Launcher",
                     "/silent",
                 };
-                Run();
+                return Run(true) == 0;
             }
         }
 
@@ -243,9 +243,8 @@ namespace Launcher.Helpers
         }
 
         /// <summary>
-        /// All launch settings are static and shared by every subclass. A value set by one tool,
-        /// such as Elevation or RedirectStdOut, carries into the next launch unless that tool sets
-        /// it again.
+        /// All launch settings are static and shared by every subclass; each construction resets
+        /// them, so nothing set for one tool, such as Args or Elevation, carries into the next launch.
         /// </summary>
         internal class Process : System.Diagnostics.Process
         {
@@ -261,9 +260,15 @@ namespace Launcher.Helpers
             public static bool SingleInstance = false;
             public static bool CheckBeforeRun = true;
 
-            internal Process() {}
+            internal Process()
+            {
+                Args = new string[] { };
+                Elevation = CreateNoWindow = RedirectStdOut = SingleInstance = false;
+                MaxExecTime = 0;
+                DisplayOutput = CheckBeforeRun = true;
+            }
 
-            internal Process(string filename, string workingdir, string[] args)
+            internal Process(string filename, string workingdir, string[] args) : this()
             {
                 FileName = filename;
                 WorkingDir = workingdir;
@@ -273,12 +278,12 @@ namespace Launcher.Helpers
             internal static bool IsRunning() => GetProcesses().Any(x => x.Id == Pid);
 
             /// <summary>
-            /// Passes no waitForExit, so it returns 0 right after a successful start and -1 if the
-            /// start throws.
+            /// Without waitForExit it returns 0 right after a successful start; with it, the exit
+            /// code. It returns -1 if the start throws.
             /// </summary>
-            protected static int Run()
+            protected static int Run(bool waitForExit = false)
             {
-                return ToolProcess(FileName, WorkingDir, Args, Elevation, CreateNoWindow, RedirectStdOut, MaxExecTime, DisplayOutput);
+                return ToolProcess(FileName, WorkingDir, Args, Elevation, CreateNoWindow, RedirectStdOut, MaxExecTime, DisplayOutput, waitForExit);
             }
 
             private static int ToolProcess(string fileName, string workingDir, string[] args,
@@ -301,8 +306,8 @@ namespace Launcher.Helpers
                     processStartInfo = new ProcessStartInfo
                     {
                         Verb = elevation ? "runas" : "",
-                        FileName = redirectStdOut ? $"{workingDir}\\{fileName.Clean()}" : fileName.Clean(),
-                        WorkingDirectory = workingDir,
+                        FileName = FindProgram(fileName, workingDir, redirectStdOut),
+                        WorkingDirectory = OnDisk(workingDir),
                         Arguments = string.Join(" ", args),
                         RedirectStandardOutput = redirectStdOut,
                         RedirectStandardError = redirectStdOut,
@@ -344,6 +349,7 @@ namespace Launcher.Helpers
                 try
                 {
                     p.Start();
+                    Pid = p.Id;
 
                     if (redirectStdOut)
                     {
@@ -378,6 +384,40 @@ namespace Launcher.Helpers
                     Console.WriteLine(string.Empty);
 
                 return p.ExitCode;
+            }
+
+            /// <summary>
+            /// The program is looked for in the working folder first, with ".exe" added to a name
+            /// that has none, as the Windows shell does; otherwise the name is left to the shell.
+            /// </summary>
+            private static string FindProgram(string fileName, string workingDir, bool redirectStdOut)
+            {
+                foreach (var candidate in new[] { fileName, fileName + ".exe" })
+                {
+                    var path = OnDisk(Path.Combine(workingDir ?? "", candidate));
+                    if (path.IsFile()) return Path.GetFullPath(path);
+                }
+                return redirectStdOut ? $"{workingDir}\\{fileName}" : fileName;
+            }
+
+            /// <summary>
+            /// The path as it is spelt on disk. Windows matches names whatever their case and takes
+            /// "\"; Mono starts a program or enters a folder only by its exact name, so each part is
+            /// looked up there.
+            /// </summary>
+            private static string OnDisk(string path)
+            {
+                if (path.IsNullOrEmpty() || Path.DirectorySeparatorChar == '\\') return path;
+                path = path.Replace('\\', '/');
+                if (!Path.IsPathRooted(path)) return path;
+                var found = "/";
+                foreach (var part in path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    var names = Directory.Exists(found) ? Directory.GetFileSystemEntries(found).Select(Path.GetFileName).ToArray() : new string[] { };
+                    found = Path.Combine(found, names.FirstOrDefault(n => n == part)
+                        ?? names.FirstOrDefault(n => string.Equals(n, part, StringComparison.OrdinalIgnoreCase)) ?? part);
+                }
+                return found;
             }
         }
     }
