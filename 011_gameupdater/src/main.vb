@@ -45,7 +45,7 @@ Public Class main
 
     ''' <summary>
     ''' With a login on the command line, commandLine runs the update with this window's folder and app id; the
-    ''' window closes, and so the program ends, once steamcmd has.
+    ''' program ends once steamcmd has.
     ''' </summary>
     Private Sub main_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If My.Application.interactive Then
@@ -57,7 +57,7 @@ Public Class main
         Threading.Tasks.Task.Run(Sub()
                                      run.WaitForExit()
                                      Threading.SpinWait.SpinUntil(Function() steamcmd.jobDone, 10000)
-                                     BeginInvoke(New Action(AddressOf Close))
+                                     BeginInvoke(New Action(AddressOf System.Windows.Forms.Application.Exit))
                                  End Sub)
     End Sub
 
