@@ -103,7 +103,7 @@ namespace Publisher
          var imagePreviewGenerator = imageGenerator;
          var steam = steamFacade;
          var checker = maliciousChecker ?? new MaliciousFilesChecker();
-         _publishingWorker = new PublishingWorker(modContentHandlers, item, imagePreviewGenerator, steam, checker, this, Settings.Default.TempDir);
+         _publishingWorker = new PublishingWorker(modContentHandlers, item, imagePreviewGenerator, steam, checker, this, Settings.Default.UseDefaultTempDir ? null : Settings.Default.TempDir);
 
          // Snapshot of the item at construction. ToList copies the tags, so later edits to the
          // source view model do not reach this description. Name must not be null, because Trim is
@@ -202,7 +202,7 @@ namespace Publisher
             {
                case SteamVisibility.Public:
                   return "Public";
-               case SteamVisibility.FriendsOnly:
+               case SteamVisibility.Friends:
                   return "Friends";
                case SteamVisibility.Private:
                   return "Private";
@@ -459,13 +459,13 @@ namespace Publisher
                case PublishState.Failed:
                   IsRunning = false;
                   break;
-               case PublishState.CoppingContentToTempDir:
+               case PublishState.CopyingToTempDirectory:
                   PublishProgressStatus = Strings.Progress_CopingToTemp;
                   break;
-               case PublishState.Uploading:
+               case PublishState.PublishingToSteamWorkshop:
                   PublishProgressStatus = Strings.PublishItemToWorkshop;
                   break;
-               case PublishState.ApplyingPreview:
+               case PublishState.CopyingFile:
                   PublishProgressStatus = Strings.Progress_CopingToTemp;
                   break;
             }
@@ -481,9 +481,11 @@ namespace Publisher
       {
          try
          {
+            _connectionChecker.StatusChanged += _connectionChecker_StatusChanged;
+            _connectionChecker.StartChecking(InternetConnCheckSpan);
             var result = await _publishingWorker.PublishWorkshopItemAsync();
             _publishedId = result.SteamId;
-            IsCompletedSuccessfully = true;
+            OnPublishCompleted();
          }
          catch (Exception exc)
          {
@@ -542,6 +544,7 @@ namespace Publisher
 
          // Runs after both success and failure, so the window always leaves the running state.
          // IsCompleted means finished, not succeeded.
+         _connectionChecker.StopChecking();
          IsCompleted = true;
          IsRunning = false;
       }
