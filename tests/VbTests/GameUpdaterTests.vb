@@ -24,7 +24,7 @@ Public Class GameUpdaterTests
         Directory.CreateDirectory(_game)
         File.Copy(Path.Combine(BinDir, "steamcmd.exe"), Path.Combine(_steam, "steamcmd.exe"))
         Process.Start("chmod", "+x """ & Path.Combine(_steam, "steamcmd.exe") & """").WaitForExit()
-        Registry.CurrentUser.DeleteSubKeyTree("Software\selrovel interactive", False)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\selrovel interactive\GameUpdater", False)
         ' Flushed: a program of its own reads it at once.
         Using k = Registry.CurrentUser.CreateSubKey("Software\selrovel interactive\GameUpdater")
             k.SetValue("path_d", _game)
@@ -37,7 +37,7 @@ Public Class GameUpdaterTests
 
     Sub Dispose() Implements IDisposable.Dispose
         arma3tools_common.configuration.currentPath = _currentPath
-        Registry.CurrentUser.DeleteSubKeyTree("Software\selrovel interactive", False)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\selrovel interactive\GameUpdater", False)
         _dir.Dispose()
     End Sub
 
