@@ -25,6 +25,7 @@ Public Class update_game
     Private _process As New Process
     Private Shared requestExit As Boolean = False
     Private updateFailed As Boolean = False
+    Private outputEnded As Boolean = False
 
     Private content_log As StreamReader
     ''' <summary>
@@ -172,6 +173,11 @@ Public Class update_game
     Private Sub GotData(ByVal sendingProcess As Object,
                     ByVal outLine As DataReceivedEventArgs)
         loggerDL.Debug("GotData")
+        ' The end of steamcmd's output: every line has been handled, so the update can be judged.
+        If outLine.Data Is Nothing AndAlso Not requestExit Then
+            outputEnded = True
+            endUpdate()
+        End If
         If Not String.IsNullOrEmpty(outLine.Data) Then
             ' A match at position 0 is not filtered, because the test is "> 0".
             If outLine.Data.IndexOf("type 'quit'") > 0 Or outLine.Data.IndexOf("stderr") > 0 Then
@@ -523,6 +529,10 @@ Public Class update_game
         Dim exitCodeOfProcess As Integer = 9999
         ' hasEnded is Shared and is never reset, so endUpdate does its work at most once per
         ' application run, across all instances of the form.
+        ' Exited can come before the last lines are read (an error line among them): it waits for them.
+        If _process.HasExited AndAlso Not outputEnded Then
+            Return
+        End If
         If Not hasEnded Then 'Check bug 200349
             Try
                 ' ExitCode throws while the process is still running, as on the "Success" path,

@@ -32,7 +32,9 @@ Public Class GameUpdaterTests
         End Using
         arma3tools_common.configuration.currentPath = _steam & Path.DirectorySeparatorChar
         steamcmd.jobDone = False
-        GetType(update_game).GetField("hasEnded", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
+        For Each name In {"hasEnded", "requestExit"}
+            GetType(update_game).GetField(name, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
+        Next
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
@@ -129,6 +131,46 @@ Public Class GameUpdaterTests
         Assert.Contains("""BetaKey""" & vbTab & vbTab & """development""", File.ReadAllText(Path.Combine(_game, "appManifest.acf")))
         Assert.Equal("development", File.ReadAllText(Path.Combine(_game, "branch_override.txt")))
         Assert.True(File.Exists(Path.Combine(_game, "Arma3GU.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub Update_WithAWrongGuardCode_ReportsTheErrorAndSkipsTheAfterUpdateSteps()
+        Dim seen As List(Of String) = Nothing
+        InDirectory(_steam, Sub() OnWindowThread(
+            Sub()
+                Using dialogs As New Answerer(Sub(f)
+                                                  If TypeOf f Is FormAuthenticator Then FindControl(Of TextBox)(f, "code").Text = "ab1"
+                                                  f.Close()
+                                              End Sub)
+                    Dim progress = StartUpdate()
+                    PumpUntil(Function() steamcmd.jobDone, "the end of the update")
+                    seen = dialogs.Seen
+                    FindControl(Of Button)(progress, "b_cancel").PerformClick()
+                End Using
+            End Sub))
+
+        Assert.True(seen.Count = 2, String.Join(vbLf, seen))
+        Assert.Equal("FormAuthenticator: Mobile Authenticator", seen(0))
+        Assert.EndsWith(": Game Updater: ERROR", seen(1))
+        Assert.False(File.Exists(Path.Combine(_steam, "config", "loginusers.txt")))
+        Assert.False(File.Exists(Path.Combine(_game, "branch_override.txt")))
+        Assert.False(File.Exists(Path.Combine(_game, "Arma3GU.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub Load_RewritesAnOutdatedDataIni()
+        Dim target = Path.Combine(BinDir, "_data", "data.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(target))
+        File.WriteAllText(target, "[Steam]" & vbCrLf & "rev=0.1" & vbCrLf & "guard_code=OLD12" & vbCrLf)
+        InDirectory(_steam, Sub() OnWindowThread(
+            Sub()
+                Dim m = DefaultForm("main")
+                m.Show()
+                m.Close()
+            End Sub))
+        Dim ini = File.ReadAllText(target)
+        Assert.Contains("rev=0.58.186", ini)
+        Assert.DoesNotContain("OLD12", ini)
     End Sub
 
     <Fact>
