@@ -22,4 +22,33 @@ Public Class StarterTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BuldozerCheck_RunsTheViewerPatchAndWaitsForIt()
+        Dim installDir = LibCommon.Config.InstallDir
+        Const toolsKey = "Software\Bohemia Interactive\arma 3 tools"
+        Using dir As New TempDir
+            Dim patches = Path.Combine(dir.Path, "Patches")
+            Directory.CreateDirectory(patches)
+            For Each f In {"buldozer_x64.exe", "LibCommon.dll", "log4net.dll"}
+                File.Copy(Path.Combine(BinDir, f), Path.Combine(patches, f))
+            Next
+            ' The patch reads the install folder from the registry, as the suite's installer leaves it.
+            Using k = Registry.CurrentUser.CreateSubKey(toolsKey)
+                k.SetValue("path", dir.Path)
+                k.Flush()
+            End Using
+            LibCommon.Config.InstallDir = dir.Path
+            Try
+                Assert.Equal(0, starter.Launcher.buldozer.check())
+            Finally
+                LibCommon.Config.InstallDir = installDir
+                Registry.CurrentUser.DeleteSubKeyTree(toolsKey, False)
+            End Try
+            ' Waited for: its log is complete (no project folder here, so nothing to patch).
+            Dim log = File.ReadAllText(Directory.GetFiles(Path.Combine(dir.Path, "logs"), "patch.*.rpt").Single())
+            Assert.Contains("Project Drive source not found", log)
+            Assert.Contains("end of patch", log)
+        End Using
+    End Sub
+
 End Class
