@@ -6,7 +6,8 @@ using System.IO;
 using System.Linq;
 
 static class Program {
-    static readonly string[] Commands = { "/installBuldozer", "/uninstallBuldozer", "/mount", "/dismount", "/extract", "/linkFolders" };
+    static readonly string[] Commands = { "/installBuldozer", "/uninstallBuldozer", "/mount", "/dismount", "/extract", "/linkFolders",
+        "/ExtractGameData", "/purgeGameData" };
 
     static int Main(string[] args) {
         var line = string.Join(" ", args);
