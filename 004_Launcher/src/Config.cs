@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using LibCommon.Extension_methods;
-using Microsoft.Win32;
 using Microsoft.OneCode.Utilities;
 
 namespace Launcher
@@ -38,11 +37,7 @@ namespace Launcher
             Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "DayZ Projects");
 
         /// <summary>The game folder of the Steam install, "" when Steam is not registered.</summary>
-        internal static string GetGamePathFromReg()
-        {
-            var steam = Registry.GetValue(@"HKEY_CURRENT_USER\Software\Valve\Steam", "SteamPath", null) as string;
-            return steam.IsNullOrEmpty() ? "" : Path.Combine(steam, "steamapps", "common", "DayZ");
-        }
+        internal static string GetGamePathFromReg() => LibCommon.Helpers.Steam.GamePath("DayZ");
 
         internal static string IniGet(string section, string key, string defaultValue)
         {

@@ -1,5 +1,3 @@
-using LibCommon.Extension_methods;
-using Microsoft.Win32;
 using static LibCommon.Helpers.FileSystem;
 
 namespace DayzToolsInstaller
@@ -8,14 +6,7 @@ namespace DayzToolsInstaller
     internal static class Game
     {
         /// <summary>&lt;SteamPath&gt;\steamapps\common\DayZ, "" when Steam is not registered.</summary>
-        internal static string Path
-        {
-            get
-            {
-                var steam = Registry.GetValue(@"HKEY_CURRENT_USER\Software\Valve\Steam", "SteamPath", null) as string;
-                return steam.IsNullOrEmpty() ? "" : System.IO.Path.Combine(steam, "steamapps", "common", "DayZ");
-            }
-        }
+        internal static string Path => LibCommon.Helpers.Steam.GamePath("DayZ");
 
         /// <summary>The file version of the game's DayZ_x64.exe (0.0.0.0 when it has none).</summary>
         internal static int[] Version => FileSys.GetExeVersion2(System.IO.Path.Combine(Path, "DayZ_x64.exe"), FileSys.VersionType.FileVersion);

@@ -409,7 +409,7 @@ namespace Launcher.Helpers
             {
                 if (path.IsNullOrEmpty() || Path.DirectorySeparatorChar == '\\') return path;
                 path = path.Replace('\\', '/');
-                if (!Path.IsPathRooted(path)) return path;
+                if (!Path.IsPathRooted(path) || File.Exists(path) || Directory.Exists(path)) return path;
                 var found = "/";
                 foreach (var part in path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
                 {

@@ -13,5 +13,12 @@ namespace LibCommon.Helpers
             foreach (var name in new[] { "SteamAppId", "SteamGameId", "SteamOverlayGameId" })
                 Environment.SetEnvironmentVariable(name, null);
         }
+
+        /// <summary>The game's folder of the Steam install, "" when Steam is not registered.</summary>
+        public static string GamePath(string game)
+        {
+            var steam = Microsoft.Win32.Registry.GetValue(@"HKEY_CURRENT_USER\Software\Valve\Steam", "SteamPath", null) as string;
+            return Extension_methods.StringExtensionMethods.IsNullOrEmpty(steam) ? "" : System.IO.Path.Combine(steam, "steamapps", "common", game);
+        }
     }
 }
