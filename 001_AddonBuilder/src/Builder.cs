@@ -61,7 +61,10 @@ namespace AddonBuilder
             // project dir - e.g. "X:\MyMod",
             string projectName = Path.GetFileName( cfg.ProjectDir.ToLowerInvariant().TrimEnd( Path.DirectorySeparatorChar ) ).ToLowerInvariant();
             // addonSubdir - e.g. "addons/myAddon/"
-            string addonSubdir = cfg.SourceDir.ToLowerInvariant().Substring( cfg.SourceDir.ToLowerInvariant().IndexOf( projectName, Math.Min( Math.Max( 0, cfg.ProjectDir.TrimEnd( Path.DirectorySeparatorChar ).Length - projectName.Length ), cfg.SourceDir.Length ) ) + projectName.Length );
+            // The project name is looked for where the project folder ends, not anywhere in the path.
+            string sourceLower = cfg.SourceDir.ToLowerInvariant();
+            int projectNameAt = sourceLower.IndexOf( projectName, Math.Min( cfg.ProjectDir.TrimEnd( Path.DirectorySeparatorChar ).Length - projectName.Length, sourceLower.Length ) );
+            string addonSubdir = sourceLower.Substring( projectNameAt + projectName.Length );
             // Strips separators left at both ends, so "\addons\myaddon\" becomes "addons\myaddon"
             // and Path.Combine does not treat it as rooted.
             addonSubdir = addonSubdir.Trim( Path.DirectorySeparatorChar );

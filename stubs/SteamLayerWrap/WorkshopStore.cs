@@ -88,7 +88,7 @@ namespace UtilsCLI
         public ulong ContentSize(ulong id)
         {
             var content = Path.Combine(ItemDir(id), "content");
-            return Directory.Exists(content) ? (ulong)new DirectoryInfo(content).GetFiles("*", SearchOption.AllDirectories).Sum(f => f.Length) : 0;
+            return Directory.Exists(content) ? Utils.IO.FileSystemUtils.MeasureDirectory(content).Size : 0;
         }
 
         private static Dictionary<string, string> ReadValues(string path)

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using log4net;
+using Utils.IO;
 
 namespace AddonBuilder.Tasks
 {
@@ -31,9 +32,7 @@ namespace AddonBuilder.Tasks
         {
             UserLogger.Info("Copying whitelisted files ...");
             var source = SourceDir.TrimEnd(Path.DirectorySeparatorChar);
-            var files = WhiteList.Where(p => !string.IsNullOrWhiteSpace(p))
-                                 .SelectMany(p => Directory.EnumerateFiles(source, p, SearchOption.AllDirectories))
-                                 .Distinct();
+            var files = FileSystemUtils.EnumerateFiles(source, WhiteList.Where(p => !string.IsNullOrWhiteSpace(p)), SearchOption.AllDirectories);
             foreach (var file in files)
             {
                 if (CancelationPending) return new BuildTaskResult<int> { Cancelled = true };

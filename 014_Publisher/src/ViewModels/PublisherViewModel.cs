@@ -441,7 +441,7 @@ namespace Publisher
             }
 
             var errors = new ModContentStructureValidator().Validate(item.ContentFolder, item.GetTags(), item.ItemType).Errors.ToList();
-            var fatal = errors.Where(e => e.Severity != Severity.Warning && e.Severity != Severity.Info).ToList();
+            var fatal = errors.Where(e => e.Severity == Severity.Error).ToList();
             if (fatal.OfType<ModContentStructureValidator.NoAddonsDirError>().Any())
             {
                 _ui.ShowMessage("NoAddonsDirInContent");

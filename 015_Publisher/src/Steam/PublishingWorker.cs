@@ -95,7 +95,7 @@ namespace Publisher.Steam
                 var tempContent = Path.Combine(tempRoot, "content");
                 try
                 {
-                    await Task.Run(() => CopyDirectory(_contentPath, tempContent));
+                    await Task.Run(() => Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(_contentPath, tempContent));
                 }
                 catch (Exception ex)
                 {
@@ -159,20 +159,6 @@ namespace Publisher.Steam
                 {
                     _reporter.ReportCleanupError(new UnableToDeleteTemporaryFolderException(ex, tempRoot));
                 }
-            }
-        }
-
-        private static void CopyDirectory(string source, string target)
-        {
-            Directory.CreateDirectory(target);
-            foreach (var file in Directory.GetFiles(source))
-            {
-                File.Copy(file, Path.Combine(target, Path.GetFileName(file)));
-            }
-
-            foreach (var dir in Directory.GetDirectories(source))
-            {
-                CopyDirectory(dir, Path.Combine(target, Path.GetFileName(dir)));
             }
         }
     }
