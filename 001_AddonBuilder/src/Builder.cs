@@ -131,7 +131,7 @@ namespace AddonBuilder
                     _tasks.Add( lstTask );
                 }
 
-                var binarizeTask = new BinarizeTask(cfg.BinarizeExePath, cfg.ProjectDir, cfg.SourceDir, cfg.TempDir, cfg.AddonPrefix, cfg.NoLogs, cfg.AppId );
+                var binarizeTask = new BinarizeTask(cfg.BinarizeExePath, cfg.ProjectDir, cfg.SourceDir, cfg.TempDir, tempDir, cfg.NoLogs, cfg.AppId );
                 _tasks.Add(binarizeTask);
 
                 if ( cfg.BinarizeAllTextures )
@@ -149,14 +149,13 @@ namespace AddonBuilder
             headerBin = new TextureHeaderBinazrizeTask(cfg.BinarizeExePath, tempDir, tempDir, binarizeFolder, cfg.ExcludeListFilename);
             _tasks.Add(headerBin);
 
-            // The packer writes into cfg.TempDir, not tempDir; generatedPboPath below assumes it
-            // names the archive after the source folder, e.g. "C:\src\myaddon" gives
-            // "<TempDir>\myaddon.pbo".
+            // The packer writes into cfg.TempDir, not tempDir, and names the archive after the
+            // folder it packs, e.g. "<TempDir>\addons\myaddon" gives "<TempDir>\myaddon.pbo".
             var packTask = new PackTask(cfg.FilebankExePath, tempDir, cfg.TempDir, cfg.AddonPrefix, cfg.ExcludeListFilename);
             _tasks.Add( packTask );
 
             var generatedPboPath = cfg.TempDir + Path.DirectorySeparatorChar +
-                                   Path.GetFileName( cfg.SourceDir.TrimEnd( Path.DirectorySeparatorChar ) ) + ".pbo";
+                                   Path.GetFileName( tempDir ) + ".pbo";
 
             // Signing has to follow packing and come before the copy, so the signature sits next
             // to the archive when it is copied.

@@ -19,16 +19,21 @@ namespace Tests.AddonBuilder001 {
 
         [Fact]
         public void BuildConvertsBinarizesAndPacksWithTheOptionsGiven() {
+            // A mixed-case addon folder with a config in a subfolder, packed under a prefix of its own.
+            var addon = Path.Combine(install.Project, "addons", "MyAddon");
+            Directory.Move(install.Addon, addon);
+            Directory.CreateDirectory(Path.Combine(addon, "weapons"));
+            File.WriteAllText(Path.Combine(addon, "weapons", "config.cpp"), "class CfgWeapons\r\n{\r\n\tclass gun {};\r\n};\r\n");
             var include = Path.Combine(install.Root, "include.txt");
             File.WriteAllText(include, "*.txt");
-            File.WriteAllText(Path.Combine(install.Addon, "data", "readme.txt"), "read me");
+            File.WriteAllText(Path.Combine(addon, "data", "readme.txt"), "read me");
             var exclude = Path.Combine(install.Root, "exclude.lst");
             File.WriteAllText(exclude, "*.bak");
-            File.WriteAllText(Path.Combine(install.Addon, "data", "old.bak"), "backup");
+            File.WriteAllText(Path.Combine(addon, "data", "old.bak"), "backup");
             var tools = install.Tools;
 
-            var output = install.Run(install.Addon, install.Out, "-temp=" + install.Temp, "-project=" + install.Project,
-                "-prefix=addons/myaddon", "-include=" + include, "-exclude=" + exclude, "-dependency=otherMod",
+            var output = install.Run(addon, install.Out, "-temp=" + install.Temp, "-project=" + install.Project,
+                "-prefix=my/prefix", "-include=" + include, "-exclude=" + exclude, "-dependency=otherMod",
                 "-binarize=" + tools + "/Binarize/binarize.exe", "-cfgconvert=" + tools + "/CfgConvert/CfgConvert.exe",
                 "-filebank=" + tools + "/FileBank/FileBank.exe", "-dssignfile=" + tools + "/DSSignFile/DSSignFile.exe",
                 "-toolsDirectory=" + tools, "-binarizeAllTextures", "-binarizeFullLogs");
@@ -36,11 +41,11 @@ namespace Tests.AddonBuilder001 {
             Assert.Contains("Build Successful", output);
             Assert.Contains("readme.txt", output.Substring(output.IndexOf("Copying whitelisted files")));
             Assert.Contains("Binarizing data", output);
-            var (properties, files) = AddonBuilder001Install.ReadPbo(Pbo);
-            Assert.Equal("addons/myaddon", properties["prefix"]);
-            Assert.Equal(new[] { "config.bin", "data\\box.p3d", "data\\box_co.paa", "data\\box_nohq.paa", "data\\readme.txt", "texHeaders.bin" },
-                         files.OrderBy(f => f, StringComparer.Ordinal));
-            Assert.False(File.Exists(Path.Combine(install.Addon, "textures.lst")));
+            var (properties, files) = AddonBuilder001Install.ReadPbo(Path.Combine(install.Out, "MyAddon.pbo"));
+            Assert.Equal("my/prefix", properties["prefix"]);
+            Assert.Equal(new[] { "config.bin", "data\\box.p3d", "data\\box_co.paa", "data\\box_nohq.paa", "data\\readme.txt", "texHeaders.bin",
+                                 "weapons\\config.bin" }, files.OrderBy(f => f, StringComparer.Ordinal));
+            Assert.False(File.Exists(Path.Combine(addon, "textures.lst")));
             var config = ReadBinaryConfig(Path.Combine(install.Temp, "addons", "myaddon", "config.bin"));
             Assert.Contains("class myaddon", config);
             Assert.Contains("dependency=\"otherMod\";", config);

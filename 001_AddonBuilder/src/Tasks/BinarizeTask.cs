@@ -12,7 +12,7 @@ namespace AddonBuilder.Tasks
         public string ProjectDir { get; private set; }
         public string SourceDir { get; private set; }
         public string TempDir { get; private set; }
-        public string AddonPrefix { get; private set; }
+        public string DestDir { get; private set; }
         public bool Silent { get; private set; }
         private static readonly ILog UserLogger = LogManager.GetLogger("user");
 
@@ -20,7 +20,7 @@ namespace AddonBuilder.Tasks
 
         public ulong? AppId { get; private set; }
 
-        public BinarizeTask(string binarizeExe, string projectDir, string sourceDir, string tempDir, string addonPrefix, bool noLogs, ulong? appId) : base (binarizeExe)
+        public BinarizeTask(string binarizeExe, string projectDir, string sourceDir, string tempDir, string destDir, bool noLogs, ulong? appId) : base (binarizeExe)
         {
             TaskId = 1;
 
@@ -30,7 +30,7 @@ namespace AddonBuilder.Tasks
             SourceDir = sourceDir;
             TaskHelper.CheckDir(tempDir);
             TempDir = tempDir;
-            AddonPrefix = addonPrefix;
+            DestDir = destDir;
             NoLogs = noLogs;
             AppId = appId;
         }
@@ -46,11 +46,10 @@ namespace AddonBuilder.Tasks
             string texturesDir = TempDir.TrimEnd('\\');
             string binPath = Path.GetDirectoryName(ProcessStartInfo.FileName);
             string source = SourceDir.TrimEnd('\\');
-            string prefix = Path.Combine(TempDir, AddonPrefix);
             int calculatedProcessesNumber = Environment.ProcessorCount;
             // The worker count follows the logical processor count, so 8 logical processors give
             // -maxProcesses=8. exclude.lst is expected directly under SourceDir.
-            ProcessStartInfo.Arguments = $@"-targetBonesInterval=56 -maxProcesses={calculatedProcessesNumber} -always -silent -addon=""{outputDir}"" -exclude=""{excludeDir}\exclude.lst"" -textures=""{texturesDir}"" -binpath=""{binPath}"" ""{source}"" ""{prefix}""";
+            ProcessStartInfo.Arguments = $@"-targetBonesInterval=56 -maxProcesses={calculatedProcessesNumber} -always -silent -addon=""{outputDir}"" -exclude=""{excludeDir}\exclude.lst"" -textures=""{texturesDir}"" -binpath=""{binPath}"" ""{source}"" ""{DestDir}""";
 
             if (NoLogs)
             {

@@ -116,7 +116,7 @@ namespace AddonBuilder.Tasks
                 }
                 // ".\a\b" becomes "a\b". It is combined with both SourcePath and TempPath so the
                 // temp folder mirrors the source layout.
-                string path2 = path.TrimStart('.').TrimStart('\\');
+                string path2 = path.TrimStart('.').TrimStart('\\', Path.DirectorySeparatorChar);
                 string file = Path.Combine(SourcePath, path2).TrimEnd('\\') + Path.DirectorySeparatorChar +
                               SharedConstants.PboConfigFilename;
                 if (File.Exists(file))
