@@ -98,6 +98,7 @@ namespace Tests.PublisherCmd016
         [InlineData("bogus /id:123456 /changeNote:x /path:{mod}", 1, "")]
         [InlineData("update /changeNote:x /path:{mod}", 2, "Required parameter is missing: /id")]
         [InlineData("update /id:123456 /path:{mod}", 2, "One of required parameter is missing")]
+        [InlineData("update /id:123456 /changeNote /path:{mod}", 2, "SYNTAX:")]
         [InlineData("update /id:123456 /id:123456 /changeNote:x /path:{mod}", 2, "SYNTAX:")]
         [InlineData("update /id:123456 /changeNote:x /path:{dir}/missing", 2, "Directory")]
         [InlineData("update /id:123456 /changeNoteFile:{dir}/missing.txt /path:{mod}", 2, "File")]

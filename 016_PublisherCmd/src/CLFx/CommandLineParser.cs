@@ -98,7 +98,7 @@ namespace PublisherCmd.CLFx
                 
                 foreach (var group in requiredGroups)
                 {
-                    if (!group.Value.Intersect(argsDictionary.Keys, StringComparer.InvariantCultureIgnoreCase).Any())
+                    if (!group.Value.Intersect(argsDictionary.Where(a => !string.IsNullOrWhiteSpace(a.Value)).Select(a => a.Key), StringComparer.InvariantCultureIgnoreCase).Any())
                     {
                         throw new InvalidOperationException("One of required parameter is missing: /" +string.Join(" or /", group.Value));
                     }
