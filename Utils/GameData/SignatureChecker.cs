@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
+using Utils.IO;
 
 namespace Utils.GameData
 {
@@ -54,9 +55,9 @@ namespace Utils.GameData
         public SignatureCheckResult Check(string rootDir)
         {
             var addons = Path.Combine(rootDir, "addons");
-            var pbos = new[] { "*.pbo", "*.ebo" }.SelectMany(p => Directory.EnumerateFiles(addons, p));
+            var pbos = FileSystemUtils.EnumerateFiles(addons, new[] { "*.pbo", "*.ebo" }, SearchOption.TopDirectoryOnly);
             return new SignatureCheckResult(pbos.Select(pbo => new SignedPboFile(pbo,
-                Directory.EnumerateFiles(addons, Path.GetFileName(pbo) + ".*.bisign")
+                FileSystemUtils.EnumerateFiles(addons, new[] { Path.GetFileName(pbo) + ".*.bisign" }, SearchOption.TopDirectoryOnly)
                     .Select(sig => new SignatureFile(sig, IsValidSignatureFile(sig, KeyNameOf(pbo, sig))))
                     .ToList())).ToList());
         }

@@ -1,17 +1,20 @@
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 
 namespace Utils.IO
 {
     public static class FileSystemUtils
     {
         /// <summary>
-        /// Files under path that match any of the search patterns ("*.pbo"), each named once.
+        /// Files under path that match any of the search patterns ("*.pbo"), each named once. As on
+        /// Windows, the case of the names does not matter.
         /// </summary>
         public static IEnumerable<string> EnumerateFiles(string path, IEnumerable<string> searchPatterns, SearchOption searchOption)
         {
-            return searchPatterns.Distinct().SelectMany(pattern => Directory.EnumerateFiles(path, pattern, searchOption)).Distinct();
+            var patterns = searchPatterns.Select(p => new Regex("^" + Regex.Escape(p).Replace(@"\*", ".*").Replace(@"\?", ".") + "$", RegexOptions.IgnoreCase)).ToList();
+            return Directory.EnumerateFiles(path, "*", searchOption).Where(file => patterns.Any(p => p.IsMatch(Path.GetFileName(file))));
         }
 
         /// <summary>

@@ -113,6 +113,15 @@ namespace Tests.Publisher015
         }
 
         [Fact]
+        public void PatternLookups_MatchNamesWhateverTheirCase()
+        {
+            File("Addons/A.PBO");
+            Assert.Empty(Validate());
+            File("tools/run.BAT");
+            Assert.True(new MaliciousFilesChecker().CheckForMaliciousFiles(_dir));
+        }
+
+        [Fact]
         public void Validator_OtherItemTypes_SkipTheChecks()
         {
             File("x.pbo");

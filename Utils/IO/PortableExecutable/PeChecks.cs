@@ -115,7 +115,7 @@ namespace Utils.IO.PortableExecutable
 
         public ExtensionLibrariesCheckResult Check(string rootDir)
         {
-            var extensions = Directory.EnumerateFiles(rootDir, "*.dll", SearchOption.TopDirectoryOnly)
+            var extensions = FileSystemUtils.EnumerateFiles(rootDir, new[] { "*.dll" }, SearchOption.TopDirectoryOnly)
                 .Select(path =>
                 {
                     var name = Path.GetFileNameWithoutExtension(path);
@@ -130,7 +130,7 @@ namespace Utils.IO.PortableExecutable
                 .Select(g => new ExtensionLibrary(g.Key, g))
                 .ToList();
             var others = Directory.EnumerateDirectories(rootDir)
-                .SelectMany(dir => Directory.EnumerateFiles(dir, "*.dll", SearchOption.AllDirectories))
+                .SelectMany(dir => FileSystemUtils.EnumerateFiles(dir, new[] { "*.dll" }, SearchOption.AllDirectories))
                 .Select(path => new ExtensionLibraryFile(path, null))
                 .ToList();
             return new ExtensionLibrariesCheckResult(extensions, others);
