@@ -41,7 +41,7 @@ namespace Tests.Launcher004
             foreach (var exe in new[] { @"Workbench\workbenchApp.exe", @"ObjectBuilder\ObjectBuilder.exe", @"AddonBuilder\AddonBuilder.exe",
                          @"TerrainBuilder\TerrainBuilder.exe", @"TerrainProcessor\TerrainProcessor.exe", @"Publisher\Publisher.exe",
                          @"CeEditor\CeEditor.exe", @"PboUtils\BankRevGui.exe", @"ImageToPAA\ImageToPAAGui.exe", @"ImageToPAA\TexView.exe",
-                         @"BrivaVia\BrivaVia.exe", @"Workdrive\Workdrive.exe", @"_Deploy\Installer.exe" })
+                         @"BrivaVia\BrivaVia.exe", @"Workdrive\Workdrive.exe", @"_Deploy\Installer.exe", @"ImageToPAA\ImageToPAA.exe" })
             {
                 var to = Path.Combine(Tools, exe.Replace('\\', Path.DirectorySeparatorChar));
                 Directory.CreateDirectory(Path.GetDirectoryName(to));
