@@ -21,6 +21,7 @@ Public Class Main
     End Sub
 
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        LibCommon.Main.Init("WAVToLIPGUI")
         LibCommon.Modules.License.IsSigned(False, "default")
         'check if file exists
         If File.Exists(ApplicationExePath) = False Then

@@ -2,6 +2,18 @@
 ''' 006 WAVToLIPGUI: a chosen WAV is converted by WAVToLIP.exe, found in the current folder.
 ''' </summary>
 Public Class WAVToLIPGUITests
+    ''' <summary>
+    ''' The suite's folder, registered as the installer does, with a program that records how it is started as its
+    ''' licence tool. LibCommon reads the registration once a process, so every test has it.
+    ''' </summary>
+    Private Shared ReadOnly Tools As String = Path.Combine(BinDir, "WAVToLIPGUI tools")
+
+    Shared Sub New()
+        Directory.CreateDirectory(Tools)
+        File.Copy(Path.Combine(BinDir, "launched.exe"), Path.Combine(Tools, "arma3tools.exe"), True)
+        Registry.CurrentUser.CreateSubKey("Software\Bohemia Interactive\arma 3 tools").SetValue("path", Tools)
+        LibCommon.Logger.CfgFile = Tools & "\Logs\"
+    End Sub
 
     ''' <summary>
     ''' One second of 16-bit mono sound at 8000 Hz, loud in its second half.
@@ -34,6 +46,16 @@ Public Class WAVToLIPGUITests
             End Sub))
         Return messages
     End Function
+
+    <Fact>
+    Public Sub Load_StartsTheLicenceToolOfTheRegisteredFolder()
+        Dim log = Path.Combine(Tools, "arma3tools.log")
+        File.Delete(log)
+        Using dir As New TempDir
+            Convert(dir.Path, "") ' the window opened (with no converter here)
+        End Using
+        Assert.Equal({Tools & "|/tool=default /mode=license"}, File.ReadAllLines(log))
+    End Sub
 
     <Fact>
     Public Sub Convert_RunsWAVToLIPOnTheChosenWav()
