@@ -61,7 +61,7 @@ static class Program {
         if (!users.Contains(user)) {
             var code = _guardCode;
             if (code == null) {
-                Say("This computer has not been authenticated for your account using Steam Guard mobile authenticator.");
+                Say("This computer has not been authenticated for your account using Steam guard mobile authenticator.");
                 Console.Write("Two-factor code:");
                 Console.Out.Flush();
                 code = Console.ReadLine() ?? "";

@@ -221,7 +221,7 @@ Public Class GameUpdaterTests
     ''' Runs the installed updater with the command line given, as a program of its own.
     ''' </summary>
     Private Function RunUpdater(ParamArray args As String()) As String
-        For Each f In Directory.GetFiles(BinDir).Where(Function(x) x.EndsWith(".dll") OrElse x.EndsWith("GameUpdater.exe"))
+        For Each f In Directory.GetFiles(BinDir).Where(Function(x) x.EndsWith(".dll") OrElse x.Contains("GameUpdater.exe"))
             File.Copy(f, Path.Combine(_steam, Path.GetFileName(f)), True)
         Next
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(_steam, "GameUpdater.exe") & """ " & String.Join(" ", args)) With {
@@ -244,6 +244,34 @@ Public Class GameUpdaterTests
         Assert.True(File.Exists(Path.Combine(_game, "arma3.exe")), output)
         Assert.Equal("game", File.ReadAllText(Path.Combine(_game, "arma3.exe")))
         Assert.Equal({"player"}, File.ReadAllLines(Path.Combine(_steam, "config", "loginusers.txt")))
+    End Sub
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
+    Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (display As IntPtr, keysym As IntPtr) As Byte
+    Private Declare Function XTestFakeKeyEvent Lib "libXtst.so.6" (display As IntPtr, keycode As Integer, press As Integer, delay As IntPtr) As Integer
+    Private Declare Function XFlush Lib "libX11.so.6" (display As IntPtr) As Integer
+
+    <Fact>
+    Public Sub CommandLine_WithoutAGuardCode_ShowsTheLoginFailureAndEnds()
+        Dim ended As New ManualResetEventSlim()
+        ' The user answers the box in front with Return.
+        Dim user = Task.Run(Sub()
+                                Dim display = XOpenDisplay(IntPtr.Zero)
+                                Dim enter = XKeysymToKeycode(display, New IntPtr(&HFF0D))
+                                While Not ended.Wait(1000)
+                                    XTestFakeKeyEvent(display, enter, 1, IntPtr.Zero) : XTestFakeKeyEvent(display, enter, 0, IntPtr.Zero) : XFlush(display)
+                                End While
+                            End Sub)
+        Dim output As String
+        Try
+            output = RunUpdater("/username=player", "/password=secret")
+        Finally
+            ended.Set() : user.Wait()
+        End Try
+
+        Assert.Contains("Login Failure: Invalid Steam Password", output)
+        Assert.False(arma3tools_common.diag.system.steamcmd_isRunning())
+        Assert.False(File.Exists(Path.Combine(_game, "arma3.exe")))
     End Sub
 
     <Fact>
