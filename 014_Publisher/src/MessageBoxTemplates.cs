@@ -141,6 +141,11 @@ namespace Publisher
             get { return (MessageBoxTemplate) GetResource("DeleteItem"); }
         }
 
+        public static MessageBoxTemplate CancelModPublishing
+        {
+            get { return (MessageBoxTemplate) GetResource("CancelModPublishing"); }
+        }
+
         /// <summary>
         /// The resource indexer returns null for an absent key, so a misspelt key yields a null
         /// template rather than an exception. A resource of another type makes the caller's cast

@@ -374,6 +374,12 @@ namespace Publisher
          }
       }
 
+      /// <summary>
+      /// Asks the facade directly rather than reading IsRunning. The window close check therefore
+      /// reflects Steam's own upload state.
+      /// </summary>
+      public bool IsPublishing => _steamFacade.IsPublishing();
+
       public void Dispose()
       {
       }

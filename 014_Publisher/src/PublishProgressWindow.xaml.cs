@@ -25,8 +25,18 @@ namespace Publisher
             this.Closing += this.PublishWindow_Closing;
         }
 
+        /// <summary>
+        /// Closing while the facade still reports an upload in progress asks the user to confirm.
+        /// Any answer other than Yes keeps the window open and the upload running.
+        /// </summary>
         private void PublishWindow_Closing(object sender, CancelEventArgs e)
         {
+            if (this._vm.IsPublishing && ModernMessageBox.Show(MessageBoxTemplates.CancelModPublishing, "") != MessageBoxResult.Yes)
+            {
+                e.Cancel = true;
+                return;
+            }
+
             // Runs on every close, whether from the button or the title bar.
             this._vm.CloseWindow.Execute(null);
         }

@@ -36,6 +36,10 @@ namespace Publisher
         Task UpdateAsync(PublishDesc descriptor, IProgress<int> progress, bool contentOnly, bool contributorItem);
         void UnpublishById(ulong publishedId);
         void CancelPublishing();
+        /// <summary>
+        /// True while an UpdateAsync waits for Steam's result.
+        /// </summary>
+        bool IsPublishing();
         void CreateItem();
         /// <summary>
         /// Awaitable form of CreateItem that yields the new item's workshop id.

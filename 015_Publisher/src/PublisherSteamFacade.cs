@@ -262,6 +262,11 @@ namespace Publisher
         {
         }
 
+        public bool IsPublishing()
+        {
+            return _updateItemTcs != null;
+        }
+
         #endregion
 
         #region ISteamOperations

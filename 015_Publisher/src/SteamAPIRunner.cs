@@ -6,7 +6,8 @@ namespace Publisher
 {
     /// <summary>
     /// Pumps the Steam callbacks: calls Simulate on a background thread until Stop. The thread does
-    /// not keep the process alive.
+    /// not keep the process alive. Simulate runs outside the wrapper's lock: its callbacks may wait
+    /// for the UI thread (the facade's Invoke), which may itself be waiting for that lock.
     /// </summary>
     public class SteamAPIRunner
     {
@@ -26,7 +27,7 @@ namespace Publisher
             {
                 while (!_stop)
                 {
-                    _api.Do(api => api.Simulate());
+                    _api.Do(api => api).Simulate();
                     Thread.Sleep(20);
                 }
             }) { IsBackground = true, Name = "SteamAPIRunner" };

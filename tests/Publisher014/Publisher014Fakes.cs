@@ -1,7 +1,9 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Threading.Tasks;
 using Publisher;
 using Publisher.Steam;
@@ -75,6 +77,7 @@ namespace Tests.Publisher014
         public bool CheckOnlineStatus() { return IsSteamOnline; }
         public ISet<string> GetTags() { return new HashSet<string>(); }
         public void CancelPublishing() { }
+        public bool IsPublishing() { return false; }
         public void Publish(PublishDesc descriptor) { throw new NotSupportedException(); }
         public void UpdateOrPublish(PublishDesc descriptor) { throw new NotSupportedException(); }
         public void Update(PublishDesc descriptor) { throw new NotSupportedException(); }
@@ -88,6 +91,8 @@ namespace Tests.Publisher014
     /// <summary>
     /// Records each message, window and page the view model opens, answers questions with Answer,
     /// and publishes as the progress window does: through PublishingWorker, into a temporary folder.
+    /// Publishing records the facade's IsPublishing, which the window's close question reads, at each
+    /// progress report and after the upload.
     /// </summary>
     internal class Publisher014Ui : IPublisherUi, IPublishProgressReporter
     {
@@ -97,6 +102,8 @@ namespace Tests.Publisher014
         public string TempDir;
         public ulong CompletedId;
         public Action AfterUpload;
+        public readonly List<bool> Publishing = new List<bool>();
+        private ISteamFacade _steam;
 
         public bool ShowMessage(string templateKey, params object[] args)
         {
@@ -113,8 +120,12 @@ namespace Tests.Publisher014
         public bool ShowPublishWindow(ISteamFacade steam, WorkshopItemViewModel item, IEnumerable<IModContentProcessor> processors)
         {
             Shown.Add("PublishWindow");
+            _steam = steam;
             Processors = processors.ToList();
-            new PublishingWorker(Processors, item, null, steam, new MaliciousFilesChecker(), this, TempDir).PublishWorkshopItemAsync().Wait();
+            var upload = new PublishingWorker(Processors, item, null, steam, new MaliciousFilesChecker(), this, TempDir).PublishWorkshopItemAsync();
+            (SynchronizationContext.Current as UiThread)?.Pump(() => upload.IsCompleted);
+            upload.Wait();
+            Publishing.Add(steam.IsPublishing());
             AfterUpload?.Invoke();
             item.Changed = false;
             return true;
@@ -129,8 +140,57 @@ namespace Tests.Publisher014
 
         public void SetState(PublishState state) { }
         public void SetState(PublishState state, object param) { }
-        public void SetProgress(int progress) { }
+        public void SetProgress(int progress) { Publishing.Add(_steam.IsPublishing()); }
         public void SetCompleted(ulong publishedId) { CompletedId = publishedId; }
         public void ReportCleanupError(Exception exception) { throw exception; }
+    }
+
+    /// <summary>
+    /// A user interface thread as WPF's dispatcher runs it: Post queues the action for the thread,
+    /// Send queues it and waits for it (on the thread itself it runs at once), and a modal window
+    /// keeps running the queue until it closes (Pump).
+    /// </summary>
+    internal class UiThread : SynchronizationContext
+    {
+        private readonly BlockingCollection<Action> _queue = new BlockingCollection<Action>();
+        private readonly Thread _thread;
+
+        public UiThread()
+        {
+            _thread = new Thread(() => { SetSynchronizationContext(this); Pump(() => false); }) { IsBackground = true };
+            _thread.Start();
+        }
+
+        public override void Post(SendOrPostCallback d, object state) { _queue.Add(() => d(state)); }
+
+        public override void Send(SendOrPostCallback d, object state)
+        {
+            if (Thread.CurrentThread == _thread) d(state);
+            else Run(() => d(state), Timeout.InfiniteTimeSpan);
+        }
+
+        public void Pump(Func<bool> done)
+        {
+            while (!done()) if (_queue.TryTake(out var action, 10)) action();
+        }
+
+        /// <summary>Runs the action on the thread; false when it has not ended within the time.</summary>
+        public bool Run(Action action, TimeSpan timeout)
+        {
+            Exception error = null;
+            var ended = new ManualResetEventSlim();
+            _queue.Add(() => { try { action(); } catch (Exception e) { error = e; } ended.Set(); });
+            if (!ended.Wait(timeout)) return false;
+            if (error != null) throw new AggregateException(error);
+            return true;
+        }
+
+        /// <summary>Waits until the condition, read on the thread, holds; false after the time.</summary>
+        public bool WaitFor(Func<bool> condition, TimeSpan timeout)
+        {
+            var met = false;
+            for (var end = DateTime.UtcNow + timeout; !met && DateTime.UtcNow < end; Thread.Sleep(20)) Run(() => met = condition(), timeout);
+            return met;
+        }
     }
 }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using Publisher;
 using Publisher.ViewModels;
 using SharedResources.Mvvm;
@@ -107,6 +108,56 @@ namespace Tests.Publisher014
             Assert.False(System.IO.File.Exists(Path.Combine(_dir, "mod", "meta.cpp")));
             Assert.Equal(500UL, _vm.CurrentSelectedItem.PublishedId);
             Assert.Same(_vm.CurrentSelectedItem, _vm.SelectedListItem);
+        }
+
+        [Fact]
+        public void OnTheSteamStandIn_UnderAUserInterfaceThread_PublishesANewModThenUpdatesIt()
+        {
+            var steamDir = Path.Combine(_dir, "steam");
+            Directory.CreateDirectory(steamDir);
+            File("mod/addons/a.pbo");
+            Environment.SetEnvironmentVariable("STEAM_STANDIN_DIR", steamDir);
+            // The facade reads config.bin beside the entry program, which a test's domain lacks: running
+            // PublisherCmd.exe (beside config.bin, as in the install) with an unknown verb, which ends at
+            // once, makes it the entry program.
+            if (Assembly.GetEntryAssembly() == null) AppDomain.CurrentDomain.ExecuteAssembly(typeof(PublisherCmd.ConsoleStatusReporter).Assembly.Location, new[] { "none" });
+            var ui = new UiThread();
+            var facade = new PublisherSteamFacade();
+            PublisherViewModel vm = null;
+            try
+            {
+                Assert.True(ui.Run(() => { vm = new PublisherViewModel(facade, _ui, null); vm.Init(); }, TimeSpan.FromSeconds(10)));
+                Assert.True(ui.WaitFor(() => vm.IsSteamReady, TimeSpan.FromSeconds(10)), string.Join(" ", _ui.Shown));
+                Assert.True(ui.Run(() =>
+                {
+                    vm.NewItemCommand.Execute(null);
+                    vm.CurrentSelectedItem.Name = "My mod";
+                    vm.CurrentSelectedItem.Content.ContentFolder = Path.Combine(_dir, "mod");
+                    vm.PublishCommand.Execute(null);
+                }, TimeSpan.FromSeconds(20)), "the publish did not end");
+                var id = _ui.CompletedId;
+                var content = Path.Combine(steamDir, "items", id.ToString(), "content");
+                Assert.True(System.IO.File.Exists(Path.Combine(content, "addons", "a.pbo")));
+                Assert.True(ui.WaitFor(() => vm.Items.Any(i => i.PublishedId == id && i.Name == "My mod") && vm.CurrentSelectedItem.PublishedId == id, TimeSpan.FromSeconds(10)));
+
+                File("mod/addons/b.pbo");
+                var published = vm.CurrentSelectedItem;
+                Assert.True(ui.Run(() =>
+                {
+                    vm.CurrentSelectedItem.Content.ContentFolder = Path.Combine(_dir, "mod");
+                    vm.CurrentSelectedItem.Description = "Second";
+                    vm.PublishCommand.Execute(null);
+                }, TimeSpan.FromSeconds(20)), "the update did not end");
+                Assert.True(System.IO.File.Exists(Path.Combine(content, "addons", "b.pbo")));
+                // Closing the progress window asks during the upload, not after it.
+                Assert.Equal(new[] { true, false }, _ui.Publishing.Skip(_ui.Publishing.Count - 2));
+                Assert.True(ui.WaitFor(() => vm.Items.Single() != published && vm.Items.Single().Description == "Second", TimeSpan.FromSeconds(10)));
+                facade.Shutdown();
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("STEAM_STANDIN_DIR", null);
+            }
         }
 
         [Fact]

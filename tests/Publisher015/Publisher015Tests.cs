@@ -211,6 +211,7 @@ namespace Tests.Publisher015
             public void Update(PublishDesc descriptor) => throw new NotSupportedException();
             public void UnpublishById(ulong publishedId) => throw new NotSupportedException();
             public void CancelPublishing() => throw new NotSupportedException();
+            public bool IsPublishing() => throw new NotSupportedException();
             public void CreateItem() => throw new NotSupportedException();
             public Task<ulong> CreateItemAsync() => throw new NotSupportedException();
         }
