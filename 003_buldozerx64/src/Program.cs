@@ -107,14 +107,14 @@ namespace buldozer_x64
 
         static string GetWorkDirPath()
         {
-            string pDriveUser = LibCommon.Config.IniGet("P_Drive", "P_DriveUser", "","");
+            string pDriveUser = LibCommon.Config.IniGet("ProjectDrive", "User", "","");
 			// A custom path is used only when the flag is exactly "1" after cleaning and the
 			// folder exists; otherwise it falls back to the default under the user's documents
 			// folder.
 			if (pDriveUser.Clean() == "1")
 			{
 				// custom project drive
-				string workDir = LibCommon.Config.IniGet("P_Drive", "P_DrivePath", "","");
+				string workDir = LibCommon.Config.IniGet("ProjectDrive", "Path", "","");
 				if (Directory.Exists(workDir))
 				{
 					return workDir;

@@ -71,10 +71,10 @@ Public Class Main
         'If no install given as parameter
         If My.Computer.FileSystem.DirectoryExists(_installPath) Then
         Else
-            ' When this option is on, only P_DrivePath is tried. If that folder is missing,
+            ' When this option is on, only its Path is tried. If that folder is missing,
             ' _installPath stays empty and the check below ends the program, unless /noui is set.
-            If Config.IniGet("P_Drive", "P_DriveUser", "", "undefined").ToBool(False) Then
-                Dim dir As String = Config.IniGet("P_Drive", "P_DrivePath", "", "undefined")
+            If Config.IniGet("ProjectDrive", "User", "", "undefined").ToBool(False) Then
+                Dim dir As String = Config.IniGet("ProjectDrive", "Path", "", "undefined")
                 If My.Computer.FileSystem.DirectoryExists(dir) Then
                     Log.InfoFormat("Buldozer path (from user options) = {0}", dir)
                     _installPath = dir

@@ -37,7 +37,7 @@ namespace Tests.Buldozer003 {
             install.Dispose();
         }
 
-        /// <summary>A project folder named in settings.ini [P_Drive], holding a 64-bit buldozer.exe.</summary>
+        /// <summary>A project folder named in settings.ini as 004 writes it ([ProjectDrive]), holding a 64-bit buldozer.exe.</summary>
         string CustomProject() {
             var project = Path.Combine(install.Root, "P");
             Directory.CreateDirectory(project);
@@ -47,23 +47,28 @@ namespace Tests.Buldozer003 {
             BitConverter.GetBytes((ushort) 0x8664).CopyTo(exe, 68);
             File.WriteAllBytes(Path.Combine(project, "buldozer.exe"), exe);
             File.WriteAllText(Path.Combine(install.Root, "settings.ini"),
-                $"[P_Drive]\r\nP_DriveUser=1\r\nP_DrivePath={project}\r\n");
+                $"[ProjectDrive]\r\nUser=1\r\nPath={project}\r\n");
             return project;
         }
 
         /// <summary>Runs buldozer_x64's Main; the box, if shown, is answered with arg. Result: whether it was shown.</summary>
         static void RunMain() {
-            var answer = (DialogResult) AppDomain.CurrentDomain.GetData("arg");
+            AppDomain.CurrentDomain.SetData("result", Answer("Arma 3 Tools: Buldozer", (DialogResult) AppDomain.CurrentDomain.GetData("arg"),
+                () => AppDomain.CurrentDomain.ExecuteAssemblyByName("buldozer_x64", new string[0])));
+        }
+
+        /// <summary>Runs action, answering each box with this title that it shows; whether one was shown.</summary>
+        static bool Answer(string title, DialogResult answer, Action action) {
             var shown = false;
             using (var timer = new Timer { Interval = 100 }) {
                 timer.Tick += (s, e) => {
                     foreach (var form in Application.OpenForms.Cast<Form>().ToList())
-                        if (form.Text == "Arma 3 Tools: Buldozer") { shown = true; form.DialogResult = answer; }
+                        if (form.Text == title) { shown = true; form.DialogResult = answer; }
                 };
                 timer.Start();
-                AppDomain.CurrentDomain.ExecuteAssemblyByName("buldozer_x64", new string[0]);
+                action();
             }
-            AppDomain.CurrentDomain.SetData("result", shown);
+            return shown;
         }
 
         string WorkdriveLog => Path.Combine(install.Root, "workdrive", "workdrive.log");
@@ -76,6 +81,32 @@ namespace Tests.Buldozer003 {
             var log = install.Log("patch");
             Assert.Contains("Project Drive source found: " + project, log);
             Assert.Contains("Buldozer patched", log);
+        }
+
+        /// <summary>The project folder saved in 004's settings window is the one 003 updates.</summary>
+        [Fact]
+        public void ProjectFolderSetInTheLaunchersSettings_IsTheOneUpdated() {
+            var project = CustomProject();
+            File.Delete(Path.Combine(install.Root, "settings.ini"));
+            var tools = Launcher.Config.ToolsPath;
+            if (LibCommon.Logger.Log == null) LibCommon.Logger.Log = log4net.LogManager.GetLogger("Tests");
+            Launcher.Config.ToolsPath = install.Root;
+            try {
+                using (var settings = new Launcher.Forms.Settings()) {
+                    settings.Show();
+                    settings.Controls.Find("checkBoxDriveDefault", true).OfType<CheckBox>().Single().Checked = false;
+                    settings.Controls.Find("textBoxDrivePath", true).Single().Text = project;
+                    // The window checks both folders on closing; no game is installed here.
+                    settings.Controls.Find("textBoxGamePath", true).Single().Text = project;
+                    Assert.True(Answer("Restart Needed", DialogResult.No, settings.Controls.Find("buttonSave", true).OfType<Button>().Single().PerformClick));
+                }
+            } finally {
+                File.SetAttributes(Launcher.Config.SettingsPath, FileAttributes.Normal);
+                Launcher.Config.ToolsPath = tools;
+                Launcher.Config.Update();
+            }
+            Assert.True((bool) install.Run(RunMain, DialogResult.Yes));
+            Assert.Contains("Project Drive source found: " + project, install.Log("patch"));
         }
 
         [Fact]
@@ -98,7 +129,7 @@ namespace Tests.Buldozer003 {
 
         [Fact]
         public void MissingCustomAndDefaultFolder_StopsWithoutAsking() {
-            File.WriteAllText(Path.Combine(install.Root, "settings.ini"), "[P_Drive]\nP_DriveUser=1\nP_DrivePath=/nowhere\n");
+            File.WriteAllText(Path.Combine(install.Root, "settings.ini"), "[ProjectDrive]\nUser=1\nPath=/nowhere\n");
             Assert.False((bool) install.Run(RunMain, DialogResult.Yes));
             Assert.Contains("Project Drive source not found", install.Log("patch"));
         }

@@ -8,13 +8,13 @@ Public Class BuldozerConfiguratorTests
 
     ''' <summary>
     ''' The suite's install folder (registered as the installer does) with Terrain Builder's options,
-    ''' and a project folder holding the viewer, chosen in settings.ini.
+    ''' and a project folder holding the viewer, chosen in settings.ini as the launcher (004) writes it.
     ''' </summary>
     Private Shared Function Prepare(dir As TempDir) As String
         Dim tools = Path.Combine(dir.Path, "tools")
         Dim project = Path.Combine(dir.Path, "project")
         dir.File("tools/TerrainBuilder/TerrainBuilder.opt", "<options><exeFilePath/><launchCommand/></options>")
-        dir.File("tools/settings.ini", "[P_Drive]" & vbLf & "P_DriveUser=1" & vbLf & "P_DrivePath=" & project & vbLf)
+        dir.File("tools/settings.ini", "[ProjectDrive]" & vbLf & "User=1" & vbLf & "Path=" & project & vbLf)
         dir.File("project/buldozer.exe")
         Directory.CreateDirectory(Path.Combine(dir.Path, "cwd"))
         Using k = Registry.CurrentUser.CreateSubKey(ToolsKey)
