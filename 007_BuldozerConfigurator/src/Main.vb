@@ -60,9 +60,9 @@ Public Class Main
                 Log.InfoFormat("Buldozer path (startup args) = {0}", _installPath)
             End If
 
-            ' Stored lowercased. SetBuldozerPath later puts it at the front of the launch command.
+            ' SetBuldozerPath later puts it at the front of the launch command.
             If IO.File.Exists(arg) Then
-                _gameExe = arg.ToLower
+                _gameExe = arg
                 Log.InfoFormat("Game executable (startup args) = {0}", _gameExe)
             End If
         Next
