@@ -102,6 +102,19 @@ namespace Tests.Launcher004
         }
 
         [Fact]
+        public void TheInfoBoxShownAfterAnExportClosesOnReturn()
+        {
+            using (var main = new MainForm())
+            {
+                main.Show();
+                Assert.True(Answer("Yes", () => Click(main, "exportSettingsToolStripMenuItem")));
+                var box = Application.OpenForms.OfType<Launcher.Forms.DialogBox>().Single();
+                box.AcceptButton.PerformClick();
+                Assert.True(box.IsDisposed);
+            }
+        }
+
+        [Fact]
         public void ViewMenuOpensTheToolsWorkGameLogAndUserDataFolders()
         {
             var userData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "DayZ");

@@ -22,6 +22,7 @@ namespace Launcher.Forms
             };
             var label = new Label { Text = message, AutoSize = true, MaximumSize = new Size(400, 0), Location = new Point(56, 12) };
             var ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Anchor = AnchorStyles.Bottom | AnchorStyles.Right };
+            ok.Click += (s, e) => Close();
             Controls.AddRange(new Control[] { icon, label, ok });
             ClientSize = new Size(Math.Max(280, label.PreferredWidth + 72), Math.Max(44, label.PreferredHeight + 12) + 44);
             ok.Location = new Point(ClientSize.Width - ok.Width - 12, ClientSize.Height - ok.Height - 10);
