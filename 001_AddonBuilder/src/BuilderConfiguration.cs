@@ -233,8 +233,8 @@ namespace AddonBuilder
             if (string.IsNullOrWhiteSpace(destDir)) throw new ArgumentException("destDir");
             if (string.IsNullOrWhiteSpace(srcDir)) throw new ArgumentException("srcDir");
 
-            // Adding a separator makes GetDirectoryName return the folder itself, so
-            // "X:\out\a.pbo" yields "X:\out\a.pbo" as the directory, not "X:\out".
+            // Adding a separator makes GetDirectoryName return the folder itself; a ".pbo" path
+            // is split into its folder and file name below.
             var result = new DirAndFileInfo
             {
                 DirectoryName = Path.GetDirectoryName(destDir + Path.DirectorySeparatorChar)
@@ -242,6 +242,7 @@ namespace AddonBuilder
 
             if (string.Equals(Path.GetExtension(destDir), ".pbo", StringComparison.InvariantCultureIgnoreCase))
             {
+                result.DirectoryName = Path.GetDirectoryName(destDir);
                 result.FileName  = Path.GetFileName(destDir);
             }
             else
