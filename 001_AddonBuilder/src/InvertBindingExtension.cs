@@ -1,5 +1,7 @@
 namespace AddonBuilder
 {
+    using System;
+    using System.Globalization;
     using System.Windows.Data;
     using Properties;
 
@@ -29,6 +31,20 @@ namespace AddonBuilder
         {
             this.Source = Settings.Default;
             this.Mode = BindingMode.TwoWay;
+            this.Converter = new InvertConverter();
+        }
+
+        private sealed class InvertConverter : IValueConverter
+        {
+            public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
+            {
+                return value is bool ? !(bool)value : value;
+            }
+
+            public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)
+            {
+                return value is bool ? !(bool)value : value;
+            }
         }
     }
 }
