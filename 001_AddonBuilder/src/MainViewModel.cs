@@ -332,7 +332,10 @@ namespace AddonBuilder
 
         private void DefaultOnSettingChanging(object sender, SettingChangingEventArgs e)
         {
-            CanSignOutputFile = File.Exists(Settings.Default.SignatureFile);
+            var signatureFile = e.SettingName == nameof(Settings.Default.SignatureFile)
+                ? e.NewValue as string
+                : Settings.Default.SignatureFile;
+            CanSignOutputFile = File.Exists(signatureFile);
         }
 
         #endregion Event Listeners
