@@ -157,10 +157,11 @@ namespace AddonBuilder
                     p =>
                         {
                             var cancelled = false;
+                            Exception failure = null;
                             try
                             {
-                                // Reading p.Result rethrows a fault from Run; finally still clears
-                                // IsBusy and raises PackerFinished as finished.
+                                // Reading p.Result rethrows a fault from Run; catch logs it and
+                                // finally clears IsBusy and raises PackerFinished as failed.
                                 if (p.Result.Cancelled)
                                 {
                                     Logger.Debug("Build canceled");
@@ -206,12 +207,17 @@ namespace AddonBuilder
                                 UserLogger.Info("\n\n");
                                 UserLogger.Info(Strings.StatusReadyText);
                             }
+                            catch (Exception ex)
+                            {
+                                Logger.Error(ex);
+                                failure = ex;
+                            }
                             finally
                             {
                                 // Runs on the UI thread through uiThreadScheduler, so listeners
                                 // always get PackerFinished on that thread.
                                 IsBusy = false;
-                                this.PackerFinished.Raise(this, cancelled ? PackerFinishedEventArgs.CreateCancelled() : PackerFinishedEventArgs.CreateFinished());
+                                this.PackerFinished.Raise(this, failure != null ? PackerFinishedEventArgs.CreateFailed(failure) : cancelled ? PackerFinishedEventArgs.CreateCancelled() : PackerFinishedEventArgs.CreateFinished());
                             }
                         }, uiThreadScheduler);
                 task.Start();
