@@ -108,12 +108,6 @@ namespace Launcher.Forms
             Config.IniSet("Game", "User", Changed.BoolToInt().ToString());
             Config.IniSet("Game", "Path", textBoxGamePath.Text);
 
-            // A startup entry is removed only if one exists.
-            if (checkBoxDriveSession.Checked)
-                _startUpWorkdrive.Add();
-            else if (_startUpWorkdrive.IsStartUpItem)
-                _startUpWorkdrive.Remove();
-
             if (checkBoxRunOnStartup.Checked)
                 _startUpLauncher.Add();
             else if (_startUpLauncher.IsStartUpItem)
@@ -123,6 +117,15 @@ namespace Launcher.Forms
 
             // Update runs only after the file is locked again, once all keys are written.
             Config.Update();
+
+            // A startup entry is removed only if one exists.
+            if (checkBoxDriveSession.Checked)
+            {
+                _startUpWorkdrive = new StartUpItem("DayZ Project Drive", $@"{Config.ToolsBinPath}Workdrive\workdrive.exe", string.Join(" ", new string[] { "/y", "/Silent", "/nowarnings", "/mount", $"{Config.WorkDriveLetter}:", Config.WorkDirPath.AddQuote() }));
+                _startUpWorkdrive.Add();
+            }
+            else if (_startUpWorkdrive.IsStartUpItem)
+                _startUpWorkdrive.Remove();
         }
 
         private void Settings_Shown(object sender, EventArgs e)
