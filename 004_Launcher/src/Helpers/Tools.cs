@@ -339,11 +339,12 @@ namespace Launcher.Helpers
                         }
                     };
 
-                    // Error lines are logged but never read, because only BeginOutputReadLine is
+                    // Error lines are logged as they are read, once BeginErrorReadLine is
                     // started below.
                     p.ErrorDataReceived += (sender, e) =>
                     {
-                        Log.Error($"{e.Data}");
+                        if (!e.Data.IsNullOrEmpty())
+                            Log.Error($"{e.Data}");
                     };
                 }
                 try
@@ -354,6 +355,7 @@ namespace Launcher.Helpers
                     if (redirectStdOut)
                     {
                         p.BeginOutputReadLine();
+                        p.BeginErrorReadLine();
                     }
                 }
                 catch (Exception e)
@@ -377,7 +379,10 @@ namespace Launcher.Helpers
                 p.WaitForExit();
 
                 if (redirectStdOut)
+                {
                     p.CancelOutputRead();
+                    p.CancelErrorRead();
+                }
                 if (displayOutput)
                     Log.Debug($"Exit code for {fileName}: {p.ExitCode}");
                 if (displayOutput)
