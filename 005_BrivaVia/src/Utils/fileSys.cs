@@ -180,12 +180,16 @@ namespace BrivaVia.Utils
          */
         internal static bool Move(string source, string destination, bool replace = true, bool showEx = false)
         {
-            // The old destination is deleted before the move is tried, so it is already gone if
-            // the move then fails.
+            // The old destination is set aside before the move is tried and put back if the
+            // move then fails.
+            string backup = null;
             if (replace)
             {
                 if (System.IO.File.Exists(destination))
-                    System.IO.File.Delete(destination);
+                {
+                    backup = destination + "." + Guid.NewGuid().ToString("N");
+                    System.IO.File.Move(destination, backup);
+                }
             }
             try
             {
@@ -193,15 +197,19 @@ namespace BrivaVia.Utils
             }
             catch (Exception ex)
             {
+                if (backup != null && !System.IO.File.Exists(destination))
+                    System.IO.File.Move(backup, destination);
                 if (showEx)
                 {
                     // The source and destination are put on separate lines under the error text.
                     System.Windows.Forms.MessageBox.Show(string.Format("{0}{1}Source: {2}{1}Destination: {3}", ex.Message, Environment.NewLine, source, destination), "Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
-                    return false;
                 }
+                return false;
 
 
             }
+            if (backup != null)
+                System.IO.File.Delete(backup);
             return true;
         }
 
