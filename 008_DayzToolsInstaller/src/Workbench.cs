@@ -76,6 +76,8 @@ namespace DayzToolsInstaller
             for (var i = 1; i < lines.Length; i++)
             {
                 var line = lines[i];
+                if (string.IsNullOrWhiteSpace(line))
+                    continue;
                 var srcPath = $@"{wbSrc}{line}";
                 if (srcPath.IsFile())
                 {
@@ -135,6 +137,8 @@ namespace DayzToolsInstaller
             for (var i = 1; i < lines.Length; i++)
             {
                 var line = lines[i];
+                if (string.IsNullOrWhiteSpace(line))
+                    continue;
                 var filePath = $@"{Game.Path}\{line}";
 
                 if (filePath.IsFile())

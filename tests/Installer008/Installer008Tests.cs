@@ -71,6 +71,21 @@ namespace Tests.Installer008
         }
 
         [Fact]
+        public void RemoveSkipsABlankLineOfTheKeptList()
+        {
+            Program.Install = true;
+            Workbench.Do();
+            File.WriteAllText(Path.Combine(_game, "DayZ_x64.exe"), "game");
+            File.WriteAllLines(Path.Combine(_game, "Workbench.lst"), new[] { "Workbench", "", "workbenchApp.exe" });
+
+            Program.Install = false;
+            Workbench.Do();
+
+            Assert.False(File.Exists(Path.Combine(_game, "workbenchApp.exe")));
+            Assert.True(File.Exists(Path.Combine(_game, "DayZ_x64.exe")));
+        }
+
+        [Fact]
         public void InstallStopsOnAMissingGameOrList()
         {
             File.Delete(Path.Combine(_source, "Workbench.lst"));
