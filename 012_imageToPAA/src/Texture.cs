@@ -53,13 +53,16 @@ namespace imageToPAA
 			// Any load failure is swallowed, leaving Width and Height at 0, which isPow2 rejects.
 			try
 			{
-				currentInage = new System.Drawing.Bitmap(filePath);
+				if (fileType != type.tga)
+					currentInage = new System.Drawing.Bitmap(filePath);
 				if ( fileType == type.tga )
 				{
-					// TGA gets fixed dimensions of 2 by 2 rather than measured ones, so it always
-					// passes the power-of-two check.
-					Width = 2;
-					Height = 2;
+					// TGA cannot be decoded by System.Drawing, so its size is read from the file header.
+					Targa.TargaHeader header = new Targa.TargaHeader();
+					using (System.IO.FileStream stream = System.IO.File.OpenRead(filePath))
+						header.Read(stream);
+					Width = header.Width;
+					Height = header.Height;
 				}
 				else if (fileType == type.jpg || fileType == type.png)
 				{
@@ -83,6 +86,11 @@ namespace imageToPAA
 			}
 			catch (Exception)
 			{ }
+			finally
+			{
+				if (currentInage != null)
+					currentInage.Dispose();
+			}
 
 			fileInfo = null;
 			isLoaded = false;
