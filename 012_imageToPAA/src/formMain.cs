@@ -314,6 +314,11 @@ namespace imageToPAA
         {
             // File.Move throws when the destination already exists, so any earlier result is
             // deleted before the move.
+            if (string.Equals(Path.GetFullPath(getConvertedFile(source)), Path.GetFullPath(getResultFile(source)), StringComparison.OrdinalIgnoreCase))
+            {
+                // The destination is the source folder, so the converted file is already in place
+                return true;
+            }
             if (File.Exists(getResultFile(source)))
             {
                 // The old file needs to be deleted for the process to continue
@@ -945,17 +950,23 @@ namespace imageToPAA
                     // argument.
                     process.StartInfo.Arguments = string.Format("\"{0}\"", aFile);
                     Logger.Log.DebugFormat("{0}", aFile);
+                    DateTime previousResult = hasBeenSucceeded(source[1]) ? File.GetLastWriteTimeUtc(getResultFile(source[1])) : DateTime.MinValue;
                     try
                     {
                         process.Start();
+                        process.BeginOutputReadLine();
+                        process.BeginErrorReadLine();
                     }
                     catch (Exception ex)
                     {
-                        // A failed start is logged and the UI restored before the exception is
-                        // rethrown.
+                        // A failed start is logged and the run ends; the state and UI are
+                        // restored after the loop.
                         Logger.Log.FatalFormat("{0}: {1}", process.StartInfo.FileName, ex.Message);
                         enableUI();
-                        throw;
+                        fileErrorCount++;
+                        displayStatus(string.Format("Fail to process {0}", fName), appState.failed);
+                        process.Dispose();
+                        break;
                     }
                     // Pumping messages while the converter runs keeps the window painting. It also
                     // lets a second click on the button set the canceled state, which the loop
@@ -974,9 +985,9 @@ namespace imageToPAA
                             displayStatus(string.Format(@"Failled to move: {0}", source[1]), appState.failed);
                         }
                     }
-                    // Success means a file exists at the result path. That check does not show the
-                    // file came from this run.
-                    if (hasBeenSucceeded(source[1]))
+                    // Success means a file exists at the result path and its write time differs
+                    // from the one seen before this run.
+                    if (hasBeenSucceeded(source[1]) && File.GetLastWriteTimeUtc(getResultFile(source[1])) != previousResult)
                     {
                         fileTable.Items[i].SubItems[0].ForeColor = foregroundProceededOK;
                         // Converted entries are unchecked, so processing again skips them and the
@@ -1110,6 +1121,10 @@ namespace imageToPAA
 
         private void openInTexViewToolStripMenuItem_Click(object sender, EventArgs e)
         {
+            if (fileTableSelectedItem >= 0 && fileTableSelectedItem < fileTable.Items.Count)
+            {
+                CurrentImage = new Texture(fileTable.Items[fileTableSelectedItem].SubItems[2].Text);
+            }
             CurrentImage.OpenInTexView();
         }
 

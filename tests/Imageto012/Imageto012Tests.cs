@@ -181,6 +181,26 @@ namespace Tests.Imageto012
         }
 
         [Fact]
+        public void ProcessFiles_IntoTheSourceFolder_KeepsTheConvertedFile()
+        {
+            using (var program = new Imageto012Program())
+            {
+                formMain form = program.Open();
+                string source = program.Image("rock_co.png", 4, 4);
+                form.AddFile(source);
+                Get<CheckBox>(form, "optDest").Checked = true;
+                Get<TextBox>(form, "optDestDir").Text = program.Temp;
+                Pump(300);
+
+                using (new Imageto012Dialogs(Imageto012Dialogs.Answer("Yes")))
+                    Click(form, "btnValidate");
+
+                Assert.StartsWith("PAA stand-in rock_co.png", File.ReadAllText(Path.ChangeExtension(source, ".paa")));
+                Assert.Equal("1 file(s) converted successfully", Get<Label>(form, "textStatus").Text);
+            }
+        }
+
+        [Fact]
         public void ProcessFiles_SecondClickCancelsAfterTheCurrentFile_NoAsksNothing()
         {
             using (var program = new Imageto012Program())
