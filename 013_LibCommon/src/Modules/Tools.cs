@@ -57,7 +57,9 @@ namespace LibCommon.Modules {
                     }
                 };
                 process.ErrorDataReceived += delegate (object sender, DataReceivedEventArgs e) {
-                    _log.ErrorFormat("{0}", e.Data);
+                    if (!StringExtensionMethods.IsNullOrEmpty(e.Data)) {
+                        _log.ErrorFormat("{0}", e.Data);
+                    }
                 };
             }
             var msg = string.Format("FileName: {0}\n\tWorkingDirectory: {1}\n\tArguments: {2}\n\tVerb: {3}\n\t" +
@@ -71,9 +73,11 @@ namespace LibCommon.Modules {
                 process.Start();
                 if (redirectStdOut) {
                     process.BeginOutputReadLine();
+                    process.BeginErrorReadLine();
                 }
             } catch (Exception ex) {
                 _log.Fatal(msg, ex);
+                return ex.HResult;
             }
 
             // maxExecTime is in milliseconds and only triggers a warning. The process is not
@@ -206,7 +210,7 @@ namespace LibCommon.Modules {
             }
 
             public static int ExtractPBO(string path) {
-                var args = new[] {"/extract", path};
+                var args = new[] {"/extract", path.AddQuote()};
                 return ToolProcess(_executable, _directory, args);
             }
         }
