@@ -51,9 +51,9 @@ namespace LibCommon.Win32 {
         public static bool DeleteKey(RegistryHive registryHive, string registryPath, string key) {
             try {
                 var localKey = RegistryKey.OpenBaseKey(registryHive, RegistryView.Default);
-                // Deletes registryPath and all its subkeys under the chosen hive. Returns false on
-                // any failure, including a missing path.
-                localKey.DeleteSubKeyTree(registryPath);
+                // Deletes key under registryPath, with all its subkeys, in the chosen hive. Returns
+                // false on any failure, including a missing path.
+                localKey.DeleteSubKeyTree(registryPath + "\\" + key);
             } catch (Exception){
                 return false;
             }
