@@ -50,9 +50,10 @@ namespace SharedResources.Controls
             set
             {
                 SetValue(TextProperty, value);
-                // Needs OnApplyTemplate to have run first, or _pathTextBox is null. Bindings and
-                // XAML set TextProperty directly and skip this copy.
-                _pathTextBox.Text = value;
+                // Before OnApplyTemplate has run _pathTextBox is null, and the copy is made there
+                // instead. Bindings and XAML set TextProperty directly and skip this copy.
+                if (_pathTextBox != null)
+                    _pathTextBox.Text = value;
             }
         }
 
@@ -113,6 +114,7 @@ namespace SharedResources.Controls
             {
                 throw new NullReferenceException("TextBox_PART is missing");
             }
+            _pathTextBox.Text = Text;
         }
 
         private void UseDefaultCheck_Checked(object sender, RoutedEventArgs e)
