@@ -44,10 +44,10 @@ namespace SharedResources.MVVM
 				return;
 			}
 
-			// Only non-public instance fields whose type implements IValidableNotifyingProperty
+			// Only public and non-public instance fields whose type implements IValidableNotifyingProperty
 			// are collected.
 			_notifyProperties = GetType()
-				.GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+				.GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public)
 				.Where(t => t.FieldType.GetInterfaces().Contains(typeof(IValidableNotifyingProperty)))
 				.Select(field => (IValidableNotifyingProperty) field.GetValue(this))
 				.ToList();
