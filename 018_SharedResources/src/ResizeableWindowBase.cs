@@ -109,7 +109,7 @@ namespace SharedResources
             // FRAMECHANGED makes Windows apply the removed caption style and send WM_NCCALCSIZE.
             // The hook must already be added by then, or the system frame would come back.
             NativeMethods.SetWindowPos(hwndSource.Handle, IntPtr.Zero, 0, 0, 0, 0, SwpFlags);
-            CalculateChromeSizing();
+            Loaded += (s, e) => CalculateChromeSizing();
 
             var metrics = GetMonitorMetrics();
             if (metrics != null)
@@ -136,10 +136,11 @@ namespace SharedResources
                     Height = 800; Width = 1028; Top = 50; Left = 50;
                     return;
                 }
-                Height = wp.rcNormalPosition.Height;
-                Width = wp.rcNormalPosition.Width;
-                Top = wp.rcNormalPosition.top;
-                Left = wp.rcNormalPosition.left;
+                var fromDevice = hwndSource.CompositionTarget.TransformFromDevice;
+                Height = wp.rcNormalPosition.Height * fromDevice.M22;
+                Width = wp.rcNormalPosition.Width * fromDevice.M11;
+                Top = wp.rcNormalPosition.top * fromDevice.M22;
+                Left = wp.rcNormalPosition.left * fromDevice.M11;
             }
         }
 
