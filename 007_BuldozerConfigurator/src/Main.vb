@@ -130,10 +130,12 @@ Public Class Main
         End If
 
         ' Object Builder
+        Dim obKey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' When the viewer value's key is absent, the target choice stays open and _obExists is
             ' set. Otherwise the choice is locked to the third entry.
-            If My.Computer.Registry.CurrentUser.OpenSubKey(KeyPath & "\" & _settingName) Is Nothing Then
+            obKey = My.Computer.Registry.CurrentUser.OpenSubKey(KeyPath & "\" & _settingName)
+            If obKey Is Nothing Then
                 lb_applyTo.Enabled = True
                 _obExists = True
             Else
@@ -141,21 +143,25 @@ Public Class Main
                 lb_applyTo.SelectedIndex = 2
             End If
         Finally
+            If obKey IsNot Nothing Then obKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
         If _obExists = True Then Log.Info("Object Builder install found")
 
         ' Terrain Builder
+        Dim toolsKey As Microsoft.Win32.RegistryKey = Nothing
         Try
-            If My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools") Is Nothing Then
+            toolsKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools")
+            If toolsKey Is Nothing Then
                 _optionsFile = _toolsPath & "\TerrainBuilder"
             Else
-                _optionsFile = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _toolsPath & "\TerrainBuilder")
+                _optionsFile = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _toolsPath)
                 ' For example, Path "D:\Tools" gives "D:\Tools\TerrainBuilder\TerrainBuilder.opt"
                 ' once the file name is added below.
                 _optionsFile += "\TerrainBuilder"
             End If
         Finally
+            If toolsKey IsNot Nothing Then toolsKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
 
@@ -170,7 +176,11 @@ Public Class Main
             Log.Info("Leaving interactive mode")
             Me.Visible = False
             Me.Hide()
-            btn_save_Click(New Object(), New System.EventArgs())
+            Try
+                btn_save_Click(New Object(), New System.EventArgs())
+            Catch ex As DirectoryNotFoundException
+                Log.Fatal(ex.Message)
+            End Try
             Application.Exit()
         End If
     End Sub
@@ -264,18 +274,21 @@ Public Class Main
     Private Sub SetOb()
         Log.Info("Applying settings to Object Builder...")
         If _obExists = False Then
-            MsgBox("Cannot find Object Builder, skip configuration.", MsgBoxStyle.Critical)
+            If _noUi = False Then MsgBox("Cannot find Object Builder, skip configuration.", MsgBoxStyle.Critical)
             Exit Sub
         End If
 
+        Dim toolsKey As Microsoft.Win32.RegistryKey = Nothing
         Try
-            If My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools") Is Nothing Then
+            toolsKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools")
+            If toolsKey Is Nothing Then
                 _dllPath = _toolsPath & "\ObjectBuilder"
             Else
-                _dllPath = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _installPath & "P:\ObjectBuilder -showScriptErrors ")
+                _dllPath = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _toolsPath)
                 _dllPath += "\ObjectBuilder"
             End If
         Finally
+            If toolsKey IsNot Nothing Then toolsKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\bohemia interactive\Object Builder\CConfig", _settingName, _settingValue)
@@ -287,12 +300,14 @@ Public Class Main
     Private Sub SetTb()
         Log.InfoFormat("Applying setting to Terrain Builder...")
         If _tbExists = False Then
-            MsgBox("Cannot find Terrain Builder, skip configuration.", MsgBoxStyle.Critical)
+            If _noUi = False Then MsgBox("Cannot find Terrain Builder, skip configuration.", MsgBoxStyle.Critical)
             Exit Sub
         End If
 
         _settingValue = "-buldozer -name=Buldozer -window -exThreads=0 -disableSteam -noAsserts -cfg=p:\buldozer.cfg -showScriptErrors " & _settingValueDev
-        If UseGamePath.Checked Then
+        If _gameExe.IsNullOrEmpty = False Then
+            ' An executable given on the command line is kept.
+        ElseIf UseGamePath.Checked Then
             _gameExe = Path.Combine(_installPath, "arma3.exe")
         Else
             _gameExe = "P:\Buldozer.exe"
@@ -368,9 +383,10 @@ Public Class Main
 
     Private Sub outputCmd_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuldozerPath.TextChanged
         SetBuldozerPath()
-        ' Unticking raises UseGamePath_CheckedChanged only when the box was ticked, and only then
-        ' is the typed text copied into _installPath.
+        ' Unticking raises UseGamePath_CheckedChanged only when the box was ticked, so the typed
+        ' text is copied into _installPath here as well.
         UseGamePath.Checked = False
+        _installPath = BuldozerPath.Text
     End Sub
 
     Private Sub ButtonBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonBrowse.Click
