@@ -83,6 +83,7 @@ Module Init
                 Select Case _inputName.ToLower
                     Case "run"
                         _modeRun = True
+                        _modeValidate = False
                     Case "validate"
                         SharedResources.MessageBox.Show("Steam is going to validate the local cached data to be sure that everything is in place. ", "Arma3Tools: force validation")
                         _modeRun = False
@@ -101,8 +102,8 @@ Module Init
                 _appId = _itm.Remove(0, _inputAppId.Length)
                 _logger.Info("Set inputAppID(" & _appId & ")")
 
-                ' _modeValidate starts True and only the "validate" case assigns it, so any /appid
-                ' switch starts validation. Exit For then leaves every later switch unparsed,
+                ' _modeValidate starts True and only the "run" case clears it, so an /appid switch
+                ' not preceded by /mode=run starts validation. Exit For then leaves every later switch unparsed,
                 ' although the FsmEditor block after the loop still runs.
                 If _modeValidate Then
                     'steam://validate/<AppId>
