@@ -22,6 +22,7 @@ Public Class BI_steamCMD
 
         ' Blocks the caller until the client exits.
         steamcmd.WaitForExit()
+        steamcmd.Dispose()
 
     End Sub
 
