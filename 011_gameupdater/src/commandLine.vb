@@ -25,6 +25,11 @@ Class commandLine
     ''' </summary>
     Private Shared hasEnded As Boolean = False
 
+    ''' <summary>
+    ''' Set once a login failure has been reported, so it is reported only once.
+    ''' </summary>
+    Private loginFailed As Boolean = False
+
     Public Sub New()
         logger.Debug("New commandLine")
 
@@ -37,6 +42,9 @@ Class commandLine
 
         ' Must run before the command is built, because it fills the login fields read below.
         Me.parseArguments()
+        If My.Application.CommandLineArgs.Count < 2 Then
+            Return
+        End If
 
 
         Dim cmdParams, guardParam As String
@@ -89,6 +97,7 @@ Class commandLine
         SetText("Update started at " + Now.ToShortTimeString)
         ' GotData receives no lines until this is called after Start.
         _process.BeginOutputReadLine()
+        _process.BeginErrorReadLine()
 
     End Sub
 
@@ -98,7 +107,7 @@ Class commandLine
         If Not String.IsNullOrEmpty(outLine.Data) Then
             ' Lines containing these texts are not passed on, so they are neither logged nor
             ' checked for login failure.
-            If ((outLine.Data.IndexOf("type 'quit'") > 0) Or (outLine.Data.IndexOf("stderr") > 0)) Then
+            If ((outLine.Data.IndexOf("type 'quit'") >= 0) Or (outLine.Data.IndexOf("stderr") >= 0)) Then
                 Return
             End If
 
@@ -152,7 +161,7 @@ Class commandLine
             End If
 
             ' Read GuardCode
-            If arguments.StartsWith(steamCode.ToLower) Then
+            If arguments.StartsWith(steamCode, StringComparison.OrdinalIgnoreCase) Then
                 main.v_steam_guard = arguments.Remove(0, steamCode.Length)
             End If
         Next
@@ -173,9 +182,13 @@ Class commandLine
         ' Any line containing "guard", not only a wrong password, counts as a login failure and
         ' ends the run.
         If InStr(value, "Invalid Password") Or InStr(value, "guard") Then
+            If loginFailed Then
+                Return
+            End If
+            loginFailed = True
             MsgBox("Login Failure: Invalid Steam Password, please retry.", vbCritical)
             logger.Fatal("Login Failure: Invalid Steam Password")
-            System.Windows.Forms.Application.ExitThread()
+            System.Windows.Forms.Application.Exit()
         End If
 
     End Sub
