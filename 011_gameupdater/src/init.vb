@@ -132,7 +132,7 @@ Public Class init
             Else
                 If My.Computer.FileSystem.DirectoryExists(configuration.iniPathToArma3Dev) AndAlso configuration.iniA3_User = 1 Then
                     logger.Debug("[DEV] Path read from settings.ini")
-                    Return My.Computer.FileSystem.GetParentPath(configuration.iniPathToArma3Dev)
+                    Return configuration.iniPathToArma3Dev
                 Else
                     logger.Debug("[DEV] Path, default value")
                     Return My.Computer.FileSystem.GetParentPath(functions.detectArma3Path()) + "\Arma 3 [development]"
@@ -146,7 +146,9 @@ Public Class init
         ''' </summary>
         Private Shared Function readKeyPath(ver As String) As String
             Try
-                If Not My.Computer.Registry.CurrentUser.OpenSubKey("Software\selrovel interactive\GameUpdater") Is Nothing Then
+                Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\selrovel interactive\GameUpdater")
+                If Not key Is Nothing Then
+                    key.Close()
                     Dim dir As Object = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\selrovel interactive\GameUpdater", "path_" & ver, "NULL")
                     If My.Computer.FileSystem.DirectoryExists(dir) Then
                         Return dir
