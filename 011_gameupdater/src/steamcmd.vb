@@ -28,6 +28,7 @@ Public Class steamcmd
         debug.write("Preparing SteamCMD", "INFO", False)
 
 
+        compiler_dev = New Process()
         compiler_dev.StartInfo.FileName = "steamcmd.exe"
         compiler_dev.StartInfo.WorkingDirectory = currentPath
         compiler_dev.StartInfo.Arguments = "+app_info_print " & appid & " +quit"
@@ -40,6 +41,7 @@ Public Class steamcmd
 
 
         compiler_dev.Start()
+        compiler_dev.BeginErrorReadLine()
 
         main.l_status.Text = "Updating SteamCMD"
 
@@ -50,7 +52,9 @@ Public Class steamcmd
         My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\" & appid & ".data", compiler_dev.StandardOutput.ReadToEnd().ToString(), False)
 
         ' Appends to logFile rather than overwriting it.
+        compiler_dev.WaitForExit()
         My.Computer.FileSystem.WriteAllText(logFile, "ExitTime: " & compiler_dev.ExitTime.ToString() & vbCrLf, True)
+        compiler_dev.Close()
 
         ' Progress and status are set to done without checking steamcmd's exit code.
         main.ProgressBar1.Value = 100
