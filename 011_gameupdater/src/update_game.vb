@@ -156,6 +156,7 @@ Public Class update_game
         SetText("Update started at " & Now.ToShortTimeString)
         ' Output lines are raised on a pool thread from here on, one at a time, through GotData.
         _process.BeginOutputReadLine()
+        _process.BeginErrorReadLine()
 
     End Sub
 
@@ -179,8 +180,7 @@ Public Class update_game
             endUpdate()
         End If
         If Not String.IsNullOrEmpty(outLine.Data) Then
-            ' A match at position 0 is not filtered, because the test is "> 0".
-            If outLine.Data.IndexOf("type 'quit'") > 0 Or outLine.Data.IndexOf("stderr") > 0 Then
+            If outLine.Data.IndexOf("type 'quit'") >= 0 Or outLine.Data.IndexOf("stderr") >= 0 Then
                 Return
             End If
             Dim SetTextOfThis As String = String.Empty
