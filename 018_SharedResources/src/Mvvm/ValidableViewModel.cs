@@ -35,7 +35,7 @@ namespace SharedResources.Mvvm
 
             _notifyProperties =
                 GetType()
-                    .GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public)
                     .Where(t => t.FieldType.GetInterfaces().Contains(typeof (IValidableNotifyingProperty)))
                     .Select(@field => (IValidableNotifyingProperty) @field.GetValue(this)).ToList();
         }
