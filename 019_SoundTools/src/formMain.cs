@@ -820,9 +820,12 @@ namespace SoundTools
                     process.StartInfo.Arguments = StartInfoArguments;
                     Logger.Log.DebugFormat("process.StartInfo.Arguments {0}", process.StartInfo.Arguments);
                     
+                    DateTime previousResult = hasBeenSucceeded(parameter[1]) ? File.GetLastWriteTimeUtc(getResultFile(parameter[1])) : DateTime.MinValue;
                     bool started = false;
                     try {                        
                         started = process.Start();
+                        process.BeginOutputReadLine();
+                        process.BeginErrorReadLine();
                     } catch (Exception ex)
                     {
                         Logger.Log.FatalFormat("{0}: {1}", process.StartInfo.FileName, ex.Message);
@@ -843,9 +846,9 @@ namespace SoundTools
                         }                       
                     }
 
-                    // Success is judged only by a file existing at the result path, not by the
-                    // tool's exit code.
-                    if (hasBeenSucceeded(parameter[1]))
+                    // Success is judged by a file at the result path whose write time differs from
+                    // the one seen before this run, not by the tool's exit code.
+                    if (hasBeenSucceeded(parameter[1]) && File.GetLastWriteTimeUtc(getResultFile(parameter[1])) != previousResult)
                     {
                         fileTable.Items[i].SubItems[0].ForeColor = foregroundProceededOK;
                         // Successful rows are unchecked, so running again only retries files that
@@ -921,6 +924,11 @@ namespace SoundTools
         /// </summary>
         public Boolean moveConvertedFile(string source)
         {
+            if (string.Equals(Path.GetFullPath(getConvertedFile(source)), Path.GetFullPath(getResultFile(source)), StringComparison.OrdinalIgnoreCase))
+            {
+                // The destination is the source folder, so the converted file is already in place
+                return true;
+            }
             if (File.Exists(getResultFile(source)))
             {
                 File.Delete(getResultFile(source));
