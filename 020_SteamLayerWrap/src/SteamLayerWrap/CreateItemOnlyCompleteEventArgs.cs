@@ -11,10 +11,10 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class CreateItemOnlyCompleteEventArgs:EventArgs
 	{
-		private ulong dun;
+		private ulong _publishedId;
 
 
-		private bool duo;
+		private bool _isNewItem;
 		
 		public CreateItemOnlyCompleteEventArgs(ulong publishedId)
 		{
@@ -29,23 +29,23 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dun;
+				return _publishedId;
 			}
 			set
 			{
-				dun = value;
+				_publishedId = value;
 			}
 		}
 		public bool IsNewItem
 		{
 			[return: MarshalAs( UnmanagedType.U1 )]	get
 			{
-				return duo;
+				return _isNewItem;
 			}
 			[param: MarshalAs( UnmanagedType.U1 )]
 			set
 			{
-				duo = value;
+				_isNewItem = value;
 			}
 		}
 	}

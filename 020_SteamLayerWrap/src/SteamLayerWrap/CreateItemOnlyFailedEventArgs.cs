@@ -9,10 +9,10 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class CreateItemOnlyFailedEventArgs:QueryFailedEventArgs
 	{
-		private ulong dul;
+		private ulong _publishedId;
 
 
-		private bool dum;
+		private bool _isNewItem;
 		
 		public CreateItemOnlyFailedEventArgs():base()
 		{
@@ -22,23 +22,23 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dul;
+				return _publishedId;
 			}
 			set
 			{
-				dul = value;
+				_publishedId = value;
 			}
 		}
 		public bool IsNewItem
 		{
 			[return: MarshalAs( UnmanagedType.U1 )]	get
 			{
-				return dum;
+				return _isNewItem;
 			}
 			[param: MarshalAs( UnmanagedType.U1 )]
 			set
 			{
-				dum = value;
+				_isNewItem = value;
 			}
 		}
 	}

@@ -13,48 +13,48 @@ namespace SteamLayerWrap
 	[DataContract]
 	public class PublishDesc
 	{
-		private ulong dts;
+		private ulong _publishedId;
 
 
-		private string dtt;
+		private string _contentPath;
 
 
-		private ulong dtu;
+		private ulong _contentSize;
 
 
-		private string dtv;
+		private string _prevFile;
 
 
-		private string dtw;
+		private string _name;
 
 
-		private string dtx;
+		private string _desc;
 
 
-		private string dty;
+		private string _changeNotes;
 
 
-		private List<string> dtz;
+		private List<string> _tags;
 
 
-		private byte[] dua;
+		private byte[] _metadata;
 
 
-		private string dub;
+		private string _visibilityName;
 
 
-		private IList<KeyValuePair<string, string>> duc;
+		private IList<KeyValuePair<string, string>> _keysToAdd;
 
 
-		private IList<string> dud;
+		private IList<string> _keysToRemove;
 
 
 		private int _visibility;
 		public PublishDesc()
 		{
-			dtz = new List<string>();
-			duc = new List<KeyValuePair<string, string>>();
-			dud = new List<string>();
+			_tags = new List<string>();
+			_keysToAdd = new List<KeyValuePair<string, string>>();
+			_keysToRemove = new List<string>();
 		}
 
 		[DataMember]
@@ -62,11 +62,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dts;
+				return _publishedId;
 			}
 			set
 			{
-				dts = value;
+				_publishedId = value;
 			}
 		}
 
@@ -75,11 +75,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtt;
+				return _contentPath;
 			}
 			set
 			{
-				dtt = value;
+				_contentPath = value;
 			}
 		}
 
@@ -88,11 +88,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtu;
+				return _contentSize;
 			}
 			set
 			{
-				dtu = value;
+				_contentSize = value;
 			}
 		}
 
@@ -101,11 +101,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtv;
+				return _prevFile;
 			}
 			set
 			{
-				dtv = value;
+				_prevFile = value;
 			}
 		}
 
@@ -114,11 +114,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtw;
+				return _name;
 			}
 			set
 			{
-				dtw = value;
+				_name = value;
 			}
 		}
 
@@ -127,11 +127,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtx;
+				return _desc;
 			}
 			set
 			{
-				dtx = value;
+				_desc = value;
 			}
 		}
 
@@ -140,11 +140,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dty;
+				return _changeNotes;
 			}
 			set
 			{
-				dty = value;
+				_changeNotes = value;
 			}
 		}
         
@@ -153,11 +153,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dtz;
+				return _tags;
 			}
 			set
 			{
-				dtz = value;
+				_tags = value;
 			}
 		}
 
@@ -181,11 +181,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dua;
+				return _metadata;
 			}
 			set
 			{
-				dua = value;
+				_metadata = value;
 			}
 		}
 
@@ -226,11 +226,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dub;
+				return _visibilityName;
 			}
 			set
 			{
-				dub = value;
+				_visibilityName = value;
 			}
 		}
 
@@ -242,22 +242,22 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return duc;
+				return _keysToAdd;
 			}
 			set
 			{
-				duc = value;
+				_keysToAdd = value;
 			}
 		}
 		public IList<string> KeysToRemove
 		{
 			get
 			{
-				return dud;
+				return _keysToRemove;
 			}
 			set
 			{
-				dud = value;
+				_keysToRemove = value;
 			}
 		}
 		public string Dump()

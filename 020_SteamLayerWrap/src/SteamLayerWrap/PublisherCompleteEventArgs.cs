@@ -9,7 +9,7 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class PublisherCompleteEventArgs:EventArgs
 	{
-		private SteamFileInfoWrap dui;
+		private SteamFileInfoWrap _steamFileInfo;
 		public PublisherCompleteEventArgs(SteamFileInfoWrap info)
 		{
 			this.SteamFileInfo = info;
@@ -19,11 +19,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dui;
+				return _steamFileInfo;
 			}
 			set
 			{
-				dui = value;
+				_steamFileInfo = value;
 			}
 		}
 	}

@@ -10,10 +10,10 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class PublisherFailEventArgs:QueryFailedEventArgs
 	{
-		private ulong duj;
+		private ulong _publishedId;
 
 
-		private bool duk;
+		private bool _isNewItem;
 		public PublisherFailEventArgs():base()
 		{
 		}
@@ -21,11 +21,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return duj;
+				return _publishedId;
 			}
 			set
 			{
-				duj = value;
+				_publishedId = value;
 			}
 		}
 		
@@ -33,12 +33,12 @@ namespace SteamLayerWrap
 		{
 			[return: MarshalAs( UnmanagedType.U1 )]	get
 			{
-				return duk;
+				return _isNewItem;
 			}
 			[param: MarshalAs( UnmanagedType.U1 )]
 			set
 			{
-				duk = value;
+				_isNewItem = value;
 			}
 		}
 	}

@@ -9,7 +9,7 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class PublisherProgressEventArgs:EventArgs
 	{
-		private int duh;
+		private int _progress;
 		public PublisherProgressEventArgs(int progress)
 		{
 			this.Progress=progress;
@@ -19,11 +19,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return duh;
+				return _progress;
 			}
 			set
 			{
-				duh = value;
+				_progress = value;
 			}
 		}
 	}

@@ -15,19 +15,19 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class PublisherWrap : IDisposable
 	{
-		private EventHandler<PublisherProgressEventArgs> duz;
+		private EventHandler<PublisherProgressEventArgs> _onProgressChanged;
 
 
-		private EventHandler<PublisherCompleteEventArgs> dva;
+		private EventHandler<PublisherCompleteEventArgs> _onPublishComplete;
 
 
-		private EventHandler<PublisherFailEventArgs> dvb;
+		private EventHandler<PublisherFailEventArgs> _onPublishFail;
 
 
-		private EventHandler<CreateItemOnlyCompleteEventArgs> dvc;
+		private EventHandler<CreateItemOnlyCompleteEventArgs> _onCreateItemComplete;
 
 
-		private EventHandler<CreateItemOnlyFailedEventArgs> dvd;
+		private EventHandler<CreateItemOnlyFailedEventArgs> _onCreateItemFailed;
 
 		private readonly UtilsCLI.NativeCreateCompleteHandle _CreateItemOnlyCompleteAdapter;
 
@@ -52,12 +52,12 @@ namespace SteamLayerWrap
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{
-				duz = (EventHandler<PublisherProgressEventArgs>)Delegate.Combine(duz, value);
+				_onProgressChanged = (EventHandler<PublisherProgressEventArgs>)Delegate.Combine(_onProgressChanged, value);
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				duz = (EventHandler<PublisherProgressEventArgs>)Delegate.Remove(duz, value);
+				_onProgressChanged = (EventHandler<PublisherProgressEventArgs>)Delegate.Remove(_onProgressChanged, value);
 			}
 		}
 		
@@ -68,7 +68,7 @@ namespace SteamLayerWrap
 		protected void raise_OnProgressChanged(object value0, PublisherProgressEventArgs value1)
 		{
 			EventHandler<PublisherProgressEventArgs> d;
-			d = duz;
+			d = _onProgressChanged;
 			;
 			if (d != null)
 			{
@@ -80,19 +80,19 @@ namespace SteamLayerWrap
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{
-				dva = (EventHandler<PublisherCompleteEventArgs>)Delegate.Combine(dva, value);
+				_onPublishComplete = (EventHandler<PublisherCompleteEventArgs>)Delegate.Combine(_onPublishComplete, value);
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				dva = (EventHandler<PublisherCompleteEventArgs>)Delegate.Remove(dva, value);
+				_onPublishComplete = (EventHandler<PublisherCompleteEventArgs>)Delegate.Remove(_onPublishComplete, value);
 			}
 		}
 		
 		protected void raise_OnPublishComplete(object value0, PublisherCompleteEventArgs value1)
 		{
 			EventHandler<PublisherCompleteEventArgs> d;
-			d = dva;
+			d = _onPublishComplete;
 			;
 			if (d != null)
 			{
@@ -104,19 +104,19 @@ namespace SteamLayerWrap
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{
-				dvb = (EventHandler<PublisherFailEventArgs>)Delegate.Combine(dvb, value);
+				_onPublishFail = (EventHandler<PublisherFailEventArgs>)Delegate.Combine(_onPublishFail, value);
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				dvb = (EventHandler<PublisherFailEventArgs>)Delegate.Remove(dvb, value);
+				_onPublishFail = (EventHandler<PublisherFailEventArgs>)Delegate.Remove(_onPublishFail, value);
 			}
 		}
 		
 		protected void raise_OnPublishFail(object value0, PublisherFailEventArgs value1)
 		{
 			EventHandler<PublisherFailEventArgs> d;
-			d = dvb;
+			d = _onPublishFail;
 			;
 			if (d != null)
 			{
@@ -128,19 +128,19 @@ namespace SteamLayerWrap
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{
-				dvc = (EventHandler<CreateItemOnlyCompleteEventArgs>)Delegate.Combine(dvc, value);
+				_onCreateItemComplete = (EventHandler<CreateItemOnlyCompleteEventArgs>)Delegate.Combine(_onCreateItemComplete, value);
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				dvc = (EventHandler<CreateItemOnlyCompleteEventArgs>)Delegate.Remove(dvc, value);
+				_onCreateItemComplete = (EventHandler<CreateItemOnlyCompleteEventArgs>)Delegate.Remove(_onCreateItemComplete, value);
 			}
 		}
 		
 		protected void raise_OnCreateItemComplete(object value0, CreateItemOnlyCompleteEventArgs value1)
 		{
 			EventHandler<CreateItemOnlyCompleteEventArgs> d;
-			d = dvc;
+			d = _onCreateItemComplete;
 			;
 			if (d != null)
 			{
@@ -152,19 +152,19 @@ namespace SteamLayerWrap
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
 			{
-				dvd = (EventHandler<CreateItemOnlyFailedEventArgs>)Delegate.Combine(dvd, value);
+				_onCreateItemFailed = (EventHandler<CreateItemOnlyFailedEventArgs>)Delegate.Combine(_onCreateItemFailed, value);
 			}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
 			{
-				dvd = (EventHandler<CreateItemOnlyFailedEventArgs>)Delegate.Remove(dvd, value);
+				_onCreateItemFailed = (EventHandler<CreateItemOnlyFailedEventArgs>)Delegate.Remove(_onCreateItemFailed, value);
 			}
 		}
 		
 		protected void raise_OnCreateItemFailed(object value0, CreateItemOnlyFailedEventArgs value1)
 		{
 			EventHandler<CreateItemOnlyFailedEventArgs> d;
-			d = dvd;
+			d = _onCreateItemFailed;
 			;
 			if (d != null)
 			{
@@ -181,7 +181,7 @@ namespace SteamLayerWrap
 			EventHandler<CreateItemOnlyCompleteEventArgs> d;
 			CreateItemOnlyCompleteEventArgs i;
 			i = new CreateItemOnlyCompleteEventArgs(A_0);
-			d = dvc;
+			d = _onCreateItemComplete;
 			;
 			if (d != null)
 			{
@@ -199,7 +199,7 @@ namespace SteamLayerWrap
 			PublisherCompleteEventArgs n;
 			PublisherProgressEventArgs o;
 			o = new PublisherProgressEventArgs(100);
-			i = duz;
+			i = _onProgressChanged;
 			;
 			if (i != null)
 			{
@@ -208,7 +208,7 @@ namespace SteamLayerWrap
 			// The native file info is wrapped before handlers run; handlers receive the wrapper,
 			// not the pointer.
 			n = new PublisherCompleteEventArgs(new SteamFileInfoWrap(A_0));
-			d = dva;
+			d = _onPublishComplete;
 			;
 			if (d != null)
 			{

@@ -10,33 +10,33 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class QueryFailedEventArgs:EventArgs
 	{
-		private int due;
+		private int _errorCode;
 
 
-		private int duf;
+		private int _steamErrorCode;
 
 
-		private string dug;
+		private string _errorMessage;
 		public int ErrorCode
 		{
 			get
 			{
-				return due;
+				return _errorCode;
 			}
 			set
 			{
-				due = value;
+				_errorCode = value;
 			}
 		}
 		public int SteamErrorCode
 		{
 			get
 			{
-				return duf;
+				return _steamErrorCode;
 			}
 			set
 			{
-				duf = value;
+				_steamErrorCode = value;
 			}
 		}
 
@@ -44,11 +44,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dug;
+				return _errorMessage;
 			}
 			set
 			{
-				dug = value;
+				_errorMessage = value;
 			}
 		}
 	}

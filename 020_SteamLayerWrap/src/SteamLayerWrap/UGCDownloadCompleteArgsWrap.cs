@@ -10,9 +10,9 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCDownloadCompleteArgsWrap : EventArgs
 	{
-		private string dvt;
-		private ulong dvu;
-		private EInstallStatus dvv;
+		private string _destination;
+		private ulong _publishedId;
+		private EInstallStatus _status;
 		/// <summary>
 		/// The native status value is cast straight to EInstallStatus, so the native numbering must
 		/// match the enum order: 0 new, 1 already installed.
@@ -43,11 +43,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvt;
+				return _destination;
 			}
 			set
 			{
-				dvt = value;
+				_destination = value;
 			}
 		}
 		
@@ -55,11 +55,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvu;
+				return _publishedId;
 			}
 			set
 			{
-				dvu = value;
+				_publishedId = value;
 			}
 		}
 		
@@ -67,11 +67,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvv;
+				return _status;
 			}
 			set
 			{
-				dvv = value;
+				_status = value;
 			}
 		}
 

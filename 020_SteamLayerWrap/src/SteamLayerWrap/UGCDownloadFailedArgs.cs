@@ -8,25 +8,25 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCDownloadFailedArgs:EventArgs
 	{
-		private ulong dvz;
+		private ulong _publishedId;
 
 
-		private int dwa;
+		private int _errorCode;
 
 
-		private int dwb;
+		private int _steamErrorCode;
 
 
-		private string dwc;
+		private string _errorMessage;
 		public ulong PublishedId
 		{
 			get
 			{
-				return dvz;
+				return _publishedId;
 			}
 			set
 			{
-				dvz = value;
+				_publishedId = value;
 			}
 		}
 		
@@ -34,11 +34,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwa;
+				return _errorCode;
 			}
 			set
 			{
-				dwa = value;
+				_errorCode = value;
 			}
 		}
 
@@ -46,11 +46,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwb;
+				return _steamErrorCode;
 			}
 			set
 			{
-				dwb = value;
+				_steamErrorCode = value;
 			}
 		}
 
@@ -58,11 +58,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwc;
+				return _errorMessage;
 			}
 			set
 			{
-				dwc = value;
+				_errorMessage = value;
 			}
 		}
 	}

@@ -7,7 +7,7 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCDownloadItemCompleteArgs : EventArgs
 	{
-		private ulong dvy;
+		private ulong _publishedId;
 		public UGCDownloadItemCompleteArgs(ulong publishedId)
 		{
 			PublishedId = publishedId;
@@ -16,11 +16,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvy;
+				return _publishedId;
 			}
 			set
 			{
-				dvy = value;
+				_publishedId = value;
 			}
 		}
 	}

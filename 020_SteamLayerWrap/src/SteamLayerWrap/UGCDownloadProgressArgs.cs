@@ -10,7 +10,7 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCDownloadProgressArgs : EventArgs
 	{
-		private ulong dvw;
+		private ulong _publishedId;
 		private DownloadProgressWrap _downloadProgress;
 		public UGCDownloadProgressArgs(ulong publishedId, ulong done, ulong total)
 		{
@@ -31,11 +31,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvw;
+				return _publishedId;
 			}
 			set
 			{
-				dvw = value;
+				_publishedId = value;
 			}
 		}
 

@@ -7,7 +7,7 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCDownloadStartedArgs : EventArgs
 	{
-		private ulong dvx;
+		private ulong _publishedId;
 		public UGCDownloadStartedArgs(ulong publishedId)
 		{
 			PublishedId = publishedId;
@@ -16,11 +16,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvx;
+				return _publishedId;
 			}
 			set
 			{
-				dvx = value;
+				_publishedId = value;
 			}
 		}
 	}

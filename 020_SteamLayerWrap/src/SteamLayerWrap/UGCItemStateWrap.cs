@@ -8,35 +8,35 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCItemStateWrap
 	{
-		private ulong dvm;
-		private bool dvn;
-		private bool dvo;
-		private bool dvp;
-		private bool dvq;
-		private bool dvr;
-		private bool dvs;
+		private ulong _publishedId;
+		private bool _isInstalled;
+		private bool _isQueued;
+		private bool _isDownloading;
+		private bool _isLegacyItem;
+		private bool _isTrackedByClient;
+		private bool _isUpdateNeeded;
 		public unsafe UGCItemStateWrap(UGCItemState* native)
 		{
 			// Reads the published id from the first eight bytes of the native state, so the id
 			// must be the leading field of that struct.
-			dvm = *(ulong*)native;
-			dvo = (native->IsQueued() != 0);
-			dvp = (native->IsDownloading() != 0);
-			dvn = (native->IsInstalled() != 0);
-			dvq = (native->IsLegacyItem() != 0);
-			dvr = (native->IsTrackedByClient() != 0);
-			dvs = (native->IsUpdateNeeded() != 0);
+			_publishedId = *(ulong*)native;
+			_isQueued = (native->IsQueued() != 0);
+			_isDownloading = (native->IsDownloading() != 0);
+			_isInstalled = (native->IsInstalled() != 0);
+			_isLegacyItem = (native->IsLegacyItem() != 0);
+			_isTrackedByClient = (native->IsTrackedByClient() != 0);
+			_isUpdateNeeded = (native->IsUpdateNeeded() != 0);
 		}
 
 		public ulong PublishedId
 		{
 			get
 			{
-				return dvm;
+				return _publishedId;
 			}
 			set
 			{
-				dvm = value;
+				_publishedId = value;
 			}
 		}
 
@@ -44,11 +44,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvn;
+				return _isInstalled;
 			}
 			set
 			{
-				dvn = value;
+				_isInstalled = value;
 			}
 		}
 
@@ -56,11 +56,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvo;
+				return _isQueued;
 			}
 			set
 			{
-				dvo = value;
+				_isQueued = value;
 			}
 		}
 
@@ -68,11 +68,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvp;
+				return _isDownloading;
 			}
 			set
 			{
-				dvp = value;
+				_isDownloading = value;
 			}
 		}
 
@@ -80,11 +80,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvq;
+				return _isLegacyItem;
 			}
 			set
 			{
-				dvq = value;
+				_isLegacyItem = value;
 			}
 		}
 
@@ -92,11 +92,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvr;
+				return _isTrackedByClient;
 			}
 			set
 			{
-				dvr = value;
+				_isTrackedByClient = value;
 			}
 		}
 
@@ -104,11 +104,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dvs;
+				return _isUpdateNeeded;
 			}
 			set
 			{
-				dvs = value;
+				_isUpdateNeeded = value;
 			}
 		}
 	}

@@ -8,9 +8,9 @@ namespace SteamLayerWrap
 	/// </summary>
 	public class UGCItemStatusChangedEventArgs : EventArgs
 	{
-		private ulong dwd;
-		private UGCItemStateWrap dwe;
-		private UGCItemStateWrap dwf;
+		private ulong _publishedId;
+		private UGCItemStateWrap _oldState;
+		private UGCItemStateWrap _newState;
 		/// <summary>
 		/// Both native states are copied into wrappers here, so the pointers need only be valid
 		/// during this call.
@@ -31,11 +31,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwd;
+				return _publishedId;
 			}
 			set
 			{
-				dwd = value;
+				_publishedId = value;
 			}
 		}
 		
@@ -43,11 +43,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwe;
+				return _oldState;
 			}
 			set
 			{
-				dwe = value;
+				_oldState = value;
 			}
 		}
 		
@@ -55,11 +55,11 @@ namespace SteamLayerWrap
 		{
 			get
 			{
-				return dwf;
+				return _newState;
 			}
 			set
 			{
-				dwf = value;
+				_newState = value;
 			}
 		}
 	}
