@@ -13,7 +13,7 @@ namespace SharedResources
 		/// <summary>
 		/// The parameter reaches the action unchecked, including null.
 		/// </summary>
-		private readonly Action<object> _a;
+		private readonly Action<object> _action;
 
 		public event EventHandler CanExecuteChanged;
 
@@ -27,7 +27,7 @@ namespace SharedResources
 			{
 				throw new ArgumentNullException("a");
 			}
-			_a = a;
+			_action = a;
 		}
 
 		#endregion
@@ -44,7 +44,7 @@ namespace SharedResources
 
 		public void Execute(object parameter)
 		{
-			_a(parameter);
+			_action(parameter);
 		}
 
 		#endregion

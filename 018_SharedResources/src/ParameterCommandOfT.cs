@@ -12,7 +12,7 @@ namespace SharedResources
 	{
 		#region Private Fields
 
-		private readonly Action<T> _a;
+		private readonly Action<T> _action;
 		public event EventHandler CanExecuteChanged;
 
 		#endregion
@@ -25,7 +25,7 @@ namespace SharedResources
 			{
 				throw new ArgumentNullException("a");
 			}
-			_a = a;
+			_action = a;
 		}
 
 		#endregion
@@ -45,7 +45,7 @@ namespace SharedResources
 			// A parameter that is not a T is silently ignored rather than thrown on.
 			if (CanExecute(parameter))
 			{
-				_a((T)parameter);
+				_action((T)parameter);
 			}
 		}
 
