@@ -46,7 +46,7 @@ namespace imageToPAA
                     {
                         _txt += String.Format("X: {0} is not a power of 2. ", this._currentTga.Header.Width);
                     }
-                    if (!this._currentTga.Header.HasValidHeigth())
+                    if (!this._currentTga.Header.HasValidHeight())
                     {
                         _txt += String.Format("Y: {0} is not a power of 2. ", this._currentTga.Header.Height);
                     }
@@ -71,7 +71,7 @@ namespace imageToPAA
                     {
                         _txt += String.Format("X: {0} is not a power of 2.  ", this._currentImage.Width);
                     }
-                    if (!this._currentImage.HasValidHeigtht())
+                    if (!this._currentImage.HasValidHeight())
                     {
                         _txt += String.Format("Y: {0} is not a power of 2.  ", this._currentImage.Height);
                     }

@@ -15,7 +15,7 @@ namespace imageToPAA
 
 		private bool _disposed = false;
 
-		private readonly System.Drawing.Image currentInage = null;
+		private readonly System.Drawing.Image currentImage = null;
 
 		public string filePath { get; set; }
 		public string fileName { get; set; }
@@ -54,7 +54,7 @@ namespace imageToPAA
 			try
 			{
 				if (fileType != type.tga)
-					currentInage = new System.Drawing.Bitmap(filePath);
+					currentImage = new System.Drawing.Bitmap(filePath);
 				if ( fileType == type.tga )
 				{
 					// TGA cannot be decoded by System.Drawing, so its size is read from the file header.
@@ -68,8 +68,8 @@ namespace imageToPAA
 				{
 					try
 					{
-						Width = currentInage.Width;
-						Height = currentInage.Height;
+						Width = currentImage.Width;
+						Height = currentImage.Height;
 					}
 					catch (Exception)
 					{
@@ -88,8 +88,8 @@ namespace imageToPAA
 			{ }
 			finally
 			{
-				if (currentInage != null)
-					currentInage.Dispose();
+				if (currentImage != null)
+					currentImage.Dispose();
 			}
 
 			fileInfo = null;
@@ -131,10 +131,10 @@ namespace imageToPAA
 
 		public bool HasValidDimensions()
 		{
-			return HasValidHeigtht() && HasValidWidth();
+			return HasValidHeight() && HasValidWidth();
 		}
 
-		public bool HasValidHeigtht()
+		public bool HasValidHeight()
 		{
 			return isPow2(Height);
 		}

@@ -74,7 +74,7 @@ namespace imageToPAA.Targa
 
 		public bool HasValidDimensions()
 		{
-			return HasValidWidth() && HasValidHeigth();
+			return HasValidWidth() && HasValidHeight();
 		}
 
 		public bool HasValidWidth()
@@ -82,7 +82,7 @@ namespace imageToPAA.Targa
 			return Common.isPow2(Width);
 		}
 
-		public bool HasValidHeigth()
+		public bool HasValidHeight()
 		{
 			return Common.isPow2(Height);
 		}
