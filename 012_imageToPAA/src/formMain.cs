@@ -434,7 +434,7 @@ namespace imageToPAA
                 // The naming rule can only uncheck, so it runs after the filter has decided.
                 if (optCheckName.Checked)
                 {
-                    checkForNamimgConv(fileTable.Items[i]);
+                    checkForNamingConv(fileTable.Items[i]);
                 }
             }
         }
@@ -442,7 +442,7 @@ namespace imageToPAA
         /// <summary>
         /// Filter out item in the list?
         /// </summary>
-        internal void checkForNamimgConv(ListViewItem item)
+        internal void checkForNamingConv(ListViewItem item)
         {
             // An item stays as it is when its lowercased name ends with one of
             // config.NamingConvSuffixes; otherwise it is unchecked and grayed. Nothing is
