@@ -869,11 +869,11 @@ namespace imageToPAA
             #endregion
 
             #region Ask user for validation
-            string q = string.Format((optDest.Checked) ? "Every processed textures will be placed in to the given destination directory.{0}Do you want to proceed" : "Textures will be placed in the same directory as their source.{0}Do you want to proceed", Environment.NewLine);
+            string question = string.Format((optDest.Checked) ? "Every processed textures will be placed in to the given destination directory.{0}Do you want to proceed" : "Textures will be placed in the same directory as their source.{0}Do you want to proceed", Environment.NewLine);
 
             // The default button is the second one, No.
-            DialogResult dr = MessageBox.Show(q, @"Process the selection files?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
-            if (dr == DialogResult.No)
+            DialogResult answer = MessageBox.Show(question, @"Process the selection files?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
+            if (answer == DialogResult.No)
             {
                 ApplicationState = appState.unchanged;
                 fileTable.Cursor = Cursors.Default;
@@ -1150,19 +1150,19 @@ namespace imageToPAA
         /// </summary>
         private void fileTableContextMenu_Opening(object sender, CancelEventArgs e)
         {
-            bool atleastOne = false;
+            bool hasFocusedItem = false;
 
             for (int i = 0; i < fileTable.Items.Count; i++)
             {
                 if (fileTable.Items[i].Focused)
                 {
                     fileTableSelectedItem = i;
-                    atleastOne = true;
+                    hasFocusedItem = true;
                     break;
                 }
             }
 
-            if (!atleastOne)
+            if (!hasFocusedItem)
             {
                 fileTableContextMenu.Items[0].Enabled = false;
                 fileTableContextMenu.Items[1].Visible = false;
