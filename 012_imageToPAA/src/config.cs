@@ -67,9 +67,9 @@ namespace imageToPAA
         public static bool check()
         {
             // test registy keys for procs as well
-            var xKey = Registry.LocalMachine.OpenSubKey("Software", false).OpenSubKey("TelviRix", false);
+            var vendorKey = Registry.LocalMachine.OpenSubKey("Software", false).OpenSubKey("TelviRix", false);
             
-            if (xKey == null)
+            if (vendorKey == null)
             {
                 // {0} is Environment.NewLine, putting each numbered step on its own line.
                 var msg = String.Format("The application may not work properly because of a missing registry key, please: {0}1) Verify the local data cache from Steam {0}2) If you're running a x64 OS, Run the following program {0}'Arma 3 Tools\\Patches\\registry_x64.exe'", Environment.NewLine);

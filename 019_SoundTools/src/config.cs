@@ -47,8 +47,8 @@ namespace SoundTools
             RegistryKey root        = Registry.LocalMachine.OpenSubKey("Software", false);
             if (root != null)
             {
-                RegistryKey biPath  = root.OpenSubKey("TelviRix", false);
-                if (biPath != null)
+                RegistryKey vendorKey  = root.OpenSubKey("TelviRix", false);
+                if (vendorKey != null)
                     return true;
             }
 
