@@ -69,7 +69,7 @@ namespace AddonBuilder
                     AddConsoleLogger();
                     PrintHeaderToLogger();
 
-                    RunComandLineApp(builderArgs);
+                    RunCommandLineApp(builderArgs);
                 }
                 else
                 {
@@ -279,7 +279,7 @@ namespace AddonBuilder
         /// <summary>
         ///     Runs the command line application from given arguments.
         /// </summary>
-        private static void RunComandLineApp(BuilderCommandLine builderArgs)
+        private static void RunCommandLineApp(BuilderCommandLine builderArgs)
         {
             // The tools path is chosen in this order: an existing -toolsDirectory, then the path
             // from the platform client, then the folder of the running executable.

@@ -9,7 +9,7 @@ namespace AddonBuilder.Tasks
     {
         public string PackDir { get; private set; }
         public string AddonPrefix { get; private set; }
-        public string ExludeListPath { get; private set; }
+        public string ExcludeListPath { get; private set; }
         private static readonly ILog _userLogger = LogManager.GetLogger("user");
         private string _destDir;
 
@@ -31,7 +31,7 @@ namespace AddonBuilder.Tasks
             // Only existence is checked on the full path; the path is stored and passed as given.
             if (!File.Exists(Path.GetFullPath(excludeListPath)))
                 throw new ArgumentException("provided exclude list file does not exists", "excludeListPath");
-            ExludeListPath = excludeListPath;
+            ExcludeListPath = excludeListPath;
 
             _destDir = destDir;
         }
@@ -43,7 +43,7 @@ namespace AddonBuilder.Tasks
             // Arguments are numbered out of order, so the destination ({3}) comes before the pack
             // folder ({2}).
             ProcessStartInfo.Arguments = string.Format("-exclude \"{0}\" -property prefix={1} -dst \"{3}\" \"{2}\"",
-                ExludeListPath,
+                ExcludeListPath,
                 AddonPrefix,
                 PackDir.TrimEnd(Path.DirectorySeparatorChar),
                 _destDir.TrimEnd(Path.DirectorySeparatorChar));
