@@ -17,7 +17,7 @@ namespace AddonBuilder.Tasks
         /// Fails early on a missing pack folder, empty prefix or missing exclude list, before the
         /// packer is started.
         /// </summary>
-        public PackTask(string FilebankExe, string packDir, [NotNull] string destDir, string addonPrefix, string excludeListPath) : base(FilebankExe)
+        public PackTask(string filebankExe, string packDir, [NotNull] string destDir, string addonPrefix, string excludeListPath) : base(filebankExe)
         {
             TaskId = (int)TaskIds.FileBank;
 
