@@ -246,16 +246,16 @@ namespace AddonBuilder
         /// Logs only; the first argument is any tool path and the second its display name, padded
         /// to 15 characters.
         /// </summary>
-        private static void TestToolPath(string cfgBinarizeExePath, string binarize)
+        private static void TestToolPath(string toolPath, string toolName)
         {
-            if (!string.IsNullOrWhiteSpace(cfgBinarizeExePath) && File.Exists(cfgBinarizeExePath))
+            if (!string.IsNullOrWhiteSpace(toolPath) && File.Exists(toolPath))
             {
-                UserLogger.InfoFormat("{0,15} -      found: '{1}'.", binarize, cfgBinarizeExePath);
+                UserLogger.InfoFormat("{0,15} -      found: '{1}'.", toolName, toolPath);
             }
             else
             {
                
-                UserLogger.ErrorFormat("{0,15} - not found: '{1}'.", binarize, cfgBinarizeExePath);
+                UserLogger.ErrorFormat("{0,15} - not found: '{1}'.", toolName, toolPath);
             }
         }
     }
