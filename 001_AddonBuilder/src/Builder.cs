@@ -145,8 +145,8 @@ namespace AddonBuilder
             _tasks.Add( removeEmptyTask );
 
             BuildTask<BuildTaskResult<int>> headerBin = null;
-            var binarizeFolder = Path.GetDirectoryName(cfg.FilebankExePath);
-            headerBin = new TextureHeaderBinazrizeTask(cfg.BinarizeExePath, tempDir, tempDir, binarizeFolder, cfg.ExcludeListFilename);
+            var fileBankFolder = Path.GetDirectoryName(cfg.FilebankExePath);
+            headerBin = new TextureHeaderBinazrizeTask(cfg.BinarizeExePath, tempDir, tempDir, fileBankFolder, cfg.ExcludeListFilename);
             _tasks.Add(headerBin);
 
             // The packer writes into cfg.TempDir, not tempDir, and names the archive after the

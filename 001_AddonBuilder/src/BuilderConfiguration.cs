@@ -116,9 +116,9 @@ namespace AddonBuilder
             Dependency = args.Dependency;
             if (string.IsNullOrWhiteSpace(args.ExcludeFile))
             {
-                var binarizeFolder = Path.GetDirectoryName(FilebankExePath);
+                var fileBankFolder = Path.GetDirectoryName(FilebankExePath);
                 // Default exclude list sits next to the FileBank executable.
-                ExcludeListFilename = binarizeFolder + "\\exclude.lst";
+                ExcludeListFilename = fileBankFolder + "\\exclude.lst";
             }
             else
             {
@@ -179,8 +179,8 @@ namespace AddonBuilder
             ExcludeListFilename = settings.ExcludeFilePath;
             if (string.IsNullOrWhiteSpace(ExcludeListFilename))
             {
-                var binarizeFolder = Path.GetDirectoryName(FilebankExePath);
-                ExcludeListFilename = binarizeFolder + "\\exclude.lst";
+                var fileBankFolder = Path.GetDirectoryName(FilebankExePath);
+                ExcludeListFilename = fileBankFolder + "\\exclude.lst";
             }
             BinarizeAllTextures = settings.BinarizeAllTextures;
         }
