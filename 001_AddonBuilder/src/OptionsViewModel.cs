@@ -265,7 +265,7 @@ namespace AddonBuilder
             // A missing "addonBuilderSettings" section leaves section null, and the DefaultValue
             // lines below would then throw.
             var section = (AddonBuilderConfigurationSection)ConfigurationManager.GetSection("addonBuilderSettings");
-            var steamInstallPath = SteamHelper.Instance().Arma3ToolsPath;
+            var toolsPath = SteamHelper.Instance().Arma3ToolsPath;
 
             // Fill Author property with...
             Author.IsDefault = Properties.Settings.Default.AuthorDefault;
@@ -279,29 +279,29 @@ namespace AddonBuilder
             BinarizeExecutablePath.Value = Properties.Settings.Default.BinarizeExePath;
             // Plain string concatenation, so the tool path stored in the config section must begin
             // with whatever separator Arma3ToolsPath lacks.
-            BinarizeExecutablePath.DefaultValue = steamInstallPath + section.DefaultBinarizeExe;
+            BinarizeExecutablePath.DefaultValue = toolsPath + section.DefaultBinarizeExe;
 
             // Fill CgfConfigExecutablePath property with...
             CgfConfigExecutablePath.IsDefault = Properties.Settings.Default.UseCfgConvertDefault;
             CgfConfigExecutablePath.Value = Properties.Settings.Default.CfgConvertExePath;
-            CgfConfigExecutablePath.DefaultValue = steamInstallPath + section.DefaultCfgConvertExe;
+            CgfConfigExecutablePath.DefaultValue = toolsPath + section.DefaultCfgConvertExe;
 
             // Fill DsSignExecutablePath property with...
             DsSignExecutablePath.IsDefault = Properties.Settings.Default.UseDsSignDefault;
             DsSignExecutablePath.Value = Properties.Settings.Default.DssignfileExePath;
-            DsSignExecutablePath.DefaultValue = steamInstallPath + section.DefaultDssignFileExe;
+            DsSignExecutablePath.DefaultValue = toolsPath + section.DefaultDssignFileExe;
 
             // Fill FileBankExecutablePath property with...
             FileBankExecutablePath.IsDefault = Properties.Settings.Default.UseFileBankDefault;
             FileBankExecutablePath.Value = Properties.Settings.Default.FilebankExePath;
-            FileBankExecutablePath.DefaultValue = steamInstallPath + section.DefaultFileBankExe;
+            FileBankExecutablePath.DefaultValue = toolsPath + section.DefaultFileBankExe;
 
             // Fill FileBankExcludeFilePath property with
             FileBankExcludeFilePath.IsDefault = Properties.Settings.Default.UseDefaultExludeFilePath;
             // The default exclude list sits beside the default FileBank executable, in a file
             // named exclude.lst.
-            var dir_path = Path.GetDirectoryName(steamInstallPath + section.DefaultFileBankExe);
-            FileBankExcludeFilePath.DefaultValue = dir_path + Path.DirectorySeparatorChar + "exclude.lst";
+            var fileBankFolder = Path.GetDirectoryName(toolsPath + section.DefaultFileBankExe);
+            FileBankExcludeFilePath.DefaultValue = fileBankFolder + Path.DirectorySeparatorChar + "exclude.lst";
             // Value is set after DefaultValue here, unlike the other properties.
             FileBankExcludeFilePath.Value = Properties.Settings.Default.ExcludeFilePath;
 
