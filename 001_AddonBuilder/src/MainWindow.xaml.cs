@@ -47,21 +47,21 @@ namespace AddonBuilder
         private void LogMessagesOnCollectionChanged(object sender, System.Collections.Specialized.NotifyCollectionChangedEventArgs e)
         {
             //NOTE this MUST be done this way instead of using a ListView because we want to be able to find and copy/paste text from the log. ListView just won't let us do this easily.
-            var textBoxStuff = Resources[ "LogTextBox" ] as TextBox;
-            if( textBoxStuff != null )
+            var logTextBox = Resources[ "LogTextBox" ] as TextBox;
+            if( logTextBox != null )
             {
                 if( e.Action == System.Collections.Specialized.NotifyCollectionChangedAction.Add )
                 {
                     // Only the first new item is shown; this assumes each Add raises one event per
                     // log entry.
                     var item = ( log4net.Core.LoggingEvent )e.NewItems[ 0 ];
-                    textBoxStuff.AppendText( item.RenderedMessage );
-                    textBoxStuff.AppendText( Environment.NewLine );
-                    textBoxStuff.ScrollToEnd();
+                    logTextBox.AppendText( item.RenderedMessage );
+                    logTextBox.AppendText( Environment.NewLine );
+                    logTextBox.ScrollToEnd();
                 }
                 else if( e.Action == System.Collections.Specialized.NotifyCollectionChangedAction.Reset )
                 {
-                    textBoxStuff.Clear();
+                    logTextBox.Clear();
                 }
             }
         }
