@@ -193,8 +193,8 @@ namespace AddonBuilder
 
             // The appender is attached to the "user" logger only, not to the root, so other
             // loggers stay off screen.
-            var hierarchy = (Logger)UserLogger.Logger;
-            hierarchy.AddAppender(delegateAppender);
+            var userLogger = (Logger)UserLogger.Logger;
+            userLogger.AddAppender(delegateAppender);
 
             // Any setting change rechecks whether the signature file exists, keeping the sign
             // option in step with it.
