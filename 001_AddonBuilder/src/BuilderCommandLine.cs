@@ -310,19 +310,19 @@ namespace AddonBuilder
                     }
                 },
                 {
-                    "binarizeAllTextures:", biTexs =>
+                    "binarizeAllTextures:", value =>
                     {
                         cl.BinarizeAllTextures = true;
                     }
                 },
                 {
-                    "binarizeNoLogs", biNoLogos =>
+                    "binarizeNoLogs", value =>
                     {
                         cl.BinarizeNoLogs = true;
                     }
                 },
                 {
-                    "binarizeFullLogs", biNoLogos =>
+                    "binarizeFullLogs", value =>
                     {
                         cl.BinarizeNoLogs = false;
                     }
