@@ -116,8 +116,8 @@ namespace AddonBuilder.Tasks
                 }
                 // ".\a\b" becomes "a\b". It is combined with both SourcePath and TempPath so the
                 // temp folder mirrors the source layout.
-                string path2 = path.TrimStart('.').TrimStart('\\', Path.DirectorySeparatorChar);
-                string file = Path.Combine(SourcePath, path2).TrimEnd('\\') + Path.DirectorySeparatorChar +
+                string relativeDir = path.TrimStart('.').TrimStart('\\', Path.DirectorySeparatorChar);
+                string file = Path.Combine(SourcePath, relativeDir).TrimEnd('\\') + Path.DirectorySeparatorChar +
                               SharedConstants.PboConfigFilename;
                 if (File.Exists(file))
                 {
@@ -126,24 +126,24 @@ namespace AddonBuilder.Tasks
                         result = new BuildTaskResult<int> { Cancelled = true };
                         return false;
                     }
-                    string tmpPath = Path.Combine(TempPath, path2);
+                    string tmpPath = Path.Combine(TempPath, relativeDir);
                     Directory.CreateDirectory(tmpPath);
 
                     UserLogger.InfoFormat(" - Converting cfg \"{0}\"", file);
                     // The text output lands in the matching folder under TempPath, so a config in
                     // SourcePath\a becomes TempPath\a\config.txt.
                     ProcessStartInfo.Arguments = $"-txt -dst \"{tmpPath}\\config.txt\" \"{file}\"";
-                    var result2 = StartProcess();
-                    if (result2.Cancelled)
+                    var convertResult = StartProcess();
+                    if (convertResult.Cancelled)
                     {
                         result = new BuildTaskResult<int>() {Cancelled = true};
                         return false;
                     }
-                    if (result2.Result != 0)
+                    if (convertResult.Result != 0)
                     {
-                        UserLogger.ErrorFormat("CfgConvert returned error. Canceling... [result]={0}", result2.Result);
-                        PrintErrors(result2);
-                        result = result2;
+                        UserLogger.ErrorFormat("CfgConvert returned error. Canceling... [result]={0}", convertResult.Result);
+                        PrintErrors(convertResult);
+                        result = convertResult;
                         return false;
                     }
                     // Only converted files are recorded. This list drives the later steps and the
@@ -157,28 +157,28 @@ namespace AddonBuilder.Tasks
 
         private bool ConvertToBin(List<string> configTxtPath, out BuildTaskResult<int> result)
         {
-            foreach (string path2 in configTxtPath)
+            foreach (string configTxt in configTxtPath)
             {
                 if (CancelationPending)
                 {
                     result = new BuildTaskResult<int>() {Cancelled = true};
                     return false;
                 }
-                UserLogger.InfoFormat(" - Converting cfg \"{0}\"", path2);
+                UserLogger.InfoFormat(" - Converting cfg \"{0}\"", configTxt);
                 // The binary config is written beside config.txt in the temp folder, not into
                 // SourcePath.
-                ProcessStartInfo.Arguments = $"-bin -dst \"{Path.GetDirectoryName(path2)}{Path.DirectorySeparatorChar}{SharedConstants.PboBinarizedConfigFilename}\" \"{path2}\"";
-                var result2 = StartProcess();
-                if (result2.Cancelled)
+                ProcessStartInfo.Arguments = $"-bin -dst \"{Path.GetDirectoryName(configTxt)}{Path.DirectorySeparatorChar}{SharedConstants.PboBinarizedConfigFilename}\" \"{configTxt}\"";
+                var convertResult = StartProcess();
+                if (convertResult.Cancelled)
                 {
                     result = new BuildTaskResult<int>() { Cancelled = true };
                     return false;
                 }
-                if (result2.Result != 0)
+                if (convertResult.Result != 0)
                 {
-                    UserLogger.ErrorFormat("CfgConvert returned error. Canceling... [result]={0}", result2.Result);
-                    PrintErrors(result2);
-                    result = result2;
+                    UserLogger.ErrorFormat("CfgConvert returned error. Canceling... [result]={0}", convertResult.Result);
+                    PrintErrors(convertResult);
+                    result = convertResult;
                     return false;
                 }
                 UserLogger.Info("Converting done.");
@@ -202,15 +202,15 @@ namespace AddonBuilder.Tasks
             // deleted.
             if (configTxtPath.Count == 0)
             {
-                string path2 = TempPath + Path.DirectorySeparatorChar + "config.txt";
-                Directory.CreateDirectory(Path.GetDirectoryName(path2));
+                string configTxt = TempPath + Path.DirectorySeparatorChar + "config.txt";
+                Directory.CreateDirectory(Path.GetDirectoryName(configTxt));
                 pboConfigFile
                     .SetAuthor(Author, AuthorResolution)
                     .SetDependency(Dependency)
                     .SaveTime();
                 string pboContent = pboConfigFile.GetResult();
-                File.WriteAllText(path2, pboContent);
-                configTxtPath.Add(path2);
+                File.WriteAllText(configTxt, pboContent);
+                configTxtPath.Add(configTxt);
             }
             else
             {
