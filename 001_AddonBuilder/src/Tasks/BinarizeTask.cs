@@ -22,7 +22,7 @@ namespace AddonBuilder.Tasks
 
         public BinarizeTask(string binarizeExe, string projectDir, string sourceDir, string tempDir, string destDir, bool noLogs, ulong? appId) : base (binarizeExe)
         {
-            TaskId = 1;
+            TaskId = (int)TaskIds.Binarize;
 
             TaskHelper.CheckDir(projectDir);
             ProjectDir = projectDir;

@@ -33,7 +33,7 @@ namespace AddonBuilder.Tasks
         /// </summary>
         public CfgConvertTask(string cfgConvertExe, string tempPath, string sourcePath, string projectPath, string author, Func<string, string, string> authorResolution, string dependency) : base(cfgConvertExe)
         {
-            TaskId = 0;
+            TaskId = (int)TaskIds.CfgConvert;
             if (!File.Exists(cfgConvertExe)) throw new ArgumentException("cfgConvertExe");
             Logger.DebugFormat("[cfgConvertExe]={0}", cfgConvertExe);
             if (tempPath == null) throw new ArgumentNullException("tempPath");
