@@ -24,16 +24,16 @@ namespace AddonBuilder.Tasks {
                 var buildTaskContext = state as BuildTaskContext;
                 if (buildTaskContext != null) {
                     // A null or whitespace path means there is nothing to restore or delete.
-                    var textureLstToDelete = !string.IsNullOrWhiteSpace(buildTaskContext.TextureLstToDelete);
+                    var hasTextureLst = !string.IsNullOrWhiteSpace(buildTaskContext.TextureLstToDelete);
                     // An empty array counts as no original content, so the file gets deleted.
-                    var previousTextureLst = buildTaskContext.OriginalTexturesLstContent != null && buildTaskContext.OriginalTexturesLstContent.Length > 0;
+                    var hasOriginalContent = buildTaskContext.OriginalTexturesLstContent != null && buildTaskContext.OriginalTexturesLstContent.Length > 0;
 
-                    if (textureLstToDelete && previousTextureLst) {
+                    if (hasTextureLst && hasOriginalContent) {
                         using (FileStream fs = new FileStream(buildTaskContext.TextureLstToDelete, FileMode.Create, FileAccess.Write))
                         using (StreamWriter writer = new StreamWriter(fs)) {
                             foreach (string line in buildTaskContext.OriginalTexturesLstContent) writer.WriteLine(line);
                         }
-                    } else if (textureLstToDelete) {
+                    } else if (hasTextureLst) {
                         File.Delete(buildTaskContext.TextureLstToDelete);
                     }
                 }
