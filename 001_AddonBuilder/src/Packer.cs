@@ -190,8 +190,7 @@ namespace AddonBuilder
                                                 // Keeps the last 5 error lines; with fewer than 5,
                                                 // Skip receives a negative count and returns all of
                                                 // them.
-                                                var enumerable = list.Skip(list.Count - 5);
-                                                output = TaskIds.Binarize + " task failed.\n" + String.Join("\n", enumerable);
+                                                output = TaskIds.Binarize + " task failed.\n" + String.Join("\n", list.Skip(list.Count - 5));
                                             break;
                                         }
 
