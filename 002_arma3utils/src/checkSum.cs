@@ -32,7 +32,7 @@ namespace arma3_utils
 
             List<string> result = new List<string>();
             // basic check if install dir is available
-            if (!system.bIsArma3IntallDir(pathToArma3))
+            if (!system.bIsArma3InstallDir(pathToArma3))
             {
                 result.Add("Error:");
                 result.Add("Given directory does not contain a valid install of Arma 3");

@@ -9,7 +9,7 @@ namespace arma3_utils
         /// Counts a folder as an install if any one of the three marker files exists directly in
         /// it; subfolders are not searched.
         /// </summary>
-        public static Boolean bIsArma3IntallDir(String pathToInstallDir)
+        public static Boolean bIsArma3InstallDir(String pathToInstallDir)
         {
             Boolean isValidArma3Dir = false;
 
