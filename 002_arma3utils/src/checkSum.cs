@@ -61,11 +61,11 @@ namespace arma3_utils
                             // add it to the stringlist we gonna return
                             result.Add(file);
                             // generate hash sum of the file
-                            string checkSum = get(file, returnType);
+                            string hash = get(file, returnType);
                             // add hash sum too the result
-                            result.Add(checkSum);
+                            result.Add(hash);
                             // show us the results brother!
-                            Console.Write("Result: {0}", checkSum);
+                            Console.Write("Result: {0}", hash);
                             // and go home
                             Console.WriteLine();
                         }
