@@ -9,7 +9,7 @@ namespace BrivaVia.Utils
     /// </summary>
     internal class fileSys
     {
-        enum pathType { directory, file, unknow };
+        enum pathType { directory, file, unknown };
 
         /* 
          * Get type of path.
@@ -20,7 +20,7 @@ namespace BrivaVia.Utils
             if (System.IO.File.Exists(path))
             {
                 // The file check runs first. A path that is neither a file nor a folder falls
-                // through to unknow.
+                // through to unknown.
                 return pathType.file;
             }
             else if (System.IO.Directory.Exists(path))
@@ -29,7 +29,7 @@ namespace BrivaVia.Utils
             }
             else
             {
-                return pathType.unknow;
+                return pathType.unknown;
             }
         }
 

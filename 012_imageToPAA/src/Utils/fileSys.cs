@@ -11,11 +11,11 @@ namespace imageToPAA.Utils
         {
             directory,
             file,
-            unknow
+            unknown
         }
         /// <summary>
         /// A path that is neither an existing file nor an existing folder, including a missing one,
-        /// counts as unknow.
+        /// counts as unknown.
         /// </summary>
         private static pathType getPathType(string path)
         {
@@ -28,7 +28,7 @@ namespace imageToPAA.Utils
                 return pathType.directory;
             }
 
-            return pathType.unknow;
+            return pathType.unknown;
         }
         public static bool isDirectory(string path)
         {

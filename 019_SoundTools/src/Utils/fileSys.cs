@@ -15,16 +15,16 @@ namespace SoundTools.Utils
 		{
 			directory,
 			file,
-			unknow
+			unknown
 		}
 
 
 		private static pathType getPathType( string path )
 		{
-			// A file is checked first; a path that is neither file nor directory gives unknow.
+			// A file is checked first; a path that is neither file nor directory gives unknown.
 			if( File.Exists( path ) ) return pathType.file;
 			else if( Directory.Exists( path ) ) return pathType.directory;
-			return pathType.unknow;
+			return pathType.unknown;
 		}
 
 
