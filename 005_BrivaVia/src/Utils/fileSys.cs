@@ -82,8 +82,8 @@ namespace BrivaVia.Utils
          */
         public static void openInExplorer(string path)
         {
-            Process process1 = new Process();
-            process1.StartInfo.FileName = "explorer.exe";
+            Process process = new Process();
+            process.StartInfo.FileName = "explorer.exe";
             // Explorer is pointed at the containing folder when given a file.
             if (isFile(path)) // remove filename
             {
@@ -91,11 +91,11 @@ namespace BrivaVia.Utils
                 path = path2;
             }
             // The quotes keep a path with spaces as one argument.
-            process1.StartInfo.Arguments = String.Format("\"{0}\"", path);
+            process.StartInfo.Arguments = String.Format("\"{0}\"", path);
 
             try
             {
-                process1.Start();
+                process.Start();
             }
             catch (Exception e)
             {
@@ -112,8 +112,8 @@ namespace BrivaVia.Utils
          */
         public static void viewInExplorer(string path)
         {
-            Process process1 = new Process();
-            process1.StartInfo.FileName = "explorer.exe";
+            Process process = new Process();
+            process.StartInfo.FileName = "explorer.exe";
 
 
             // Selection only applies to files. Folders and paths that do not exist fall back to
@@ -126,11 +126,11 @@ namespace BrivaVia.Utils
 
 
             // /select opens the parent folder with the file highlighted.
-            process1.StartInfo.Arguments = String.Format("/e,/select,\"{0}\"", path);
+            process.StartInfo.Arguments = String.Format("/e,/select,\"{0}\"", path);
 
             try
             {
-                process1.Start();
+                process.Start();
             }
             catch (Exception e)
             {
@@ -145,7 +145,7 @@ namespace BrivaVia.Utils
          */
         internal static string getMD5(string fileName)
         {
-            byte[] MD5HASH = new byte[1];
+            byte[] hash = new byte[1];
 
             // A missing file is logged, not thrown. The result is then built from the one-byte
             // initial array instead of a hash.
@@ -155,7 +155,7 @@ namespace BrivaVia.Utils
                 using (var md5 = System.Security.Cryptography.MD5.Create())
                 using (var fileStream = System.IO.File.Open(fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read))
                 {
-                    MD5HASH = md5.ComputeHash(fileStream);
+                    hash = md5.ComputeHash(fileStream);
                 }
                 
             }
@@ -165,7 +165,7 @@ namespace BrivaVia.Utils
             }
 
 
-            return formatHash(MD5HASH);
+            return formatHash(hash);
         }
 
         internal static string formatHash(byte[] hashBytes)
