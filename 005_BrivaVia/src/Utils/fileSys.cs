@@ -65,7 +65,7 @@ namespace BrivaVia.Utils
         /*
          * Determine if both paths lie in the same directory.
          */
-        public static bool areEqual(string path1, string path2)
+        public static bool areInSameDirectory(string path1, string path2)
         {
             // The parent folders are compared as plain strings, so paths that differ only in
             // letter case count as different folders.
