@@ -62,17 +62,17 @@ namespace SoundTools.Utils
         path: file or folder to open */
 		public static void openInExplorer( string path )
 		{
-			Process pServerCFGEditor;
-			pServerCFGEditor = new Process( );
-			pServerCFGEditor.StartInfo.FileName = "explorer.exe";
+			Process process;
+			process = new Process( );
+			process.StartInfo.FileName = "explorer.exe";
 			// Explorer is given the containing folder for a file, so it opens the folder rather
 			// than the file.
 			if( isFile( path ) ) path = Path.GetDirectoryName( path );
 			// Quoted so paths with spaces reach explorer as one argument.
-			pServerCFGEditor.StartInfo.Arguments = string.Format( "\"{0}\"", path );
+			process.StartInfo.Arguments = string.Format( "\"{0}\"", path );
 			// The error is shown to the user and then rethrown, so callers still get the
 			// exception.
-			try { pServerCFGEditor.Start( ); }
+			try { process.Start( ); }
 			catch( Exception x ) { MessageBox.Show( x.Message ); throw; }
 		}
 
@@ -85,16 +85,16 @@ namespace SoundTools.Utils
         path: file to select */
 		public static void viewInExplorer( string path )
 		{
-			Process pServerCFGEditor;
-			pServerCFGEditor = new Process( );
-			pServerCFGEditor.StartInfo.FileName = "explorer.exe";
+			Process process;
+			process = new Process( );
+			process.StartInfo.FileName = "explorer.exe";
 			// Anything that is not an existing file is handed to openInExplorer; the process built
 			// here is then not started.
 			if( !isFile( path ) ) { openInExplorer( path ); return; }
 			// /select highlights the file inside its folder; the quotes keep paths with spaces
 			// intact.
-			pServerCFGEditor.StartInfo.Arguments = string.Format( "/e,/select,\"{0}\"", path );
-			try { pServerCFGEditor.Start( ); }
+			process.StartInfo.Arguments = string.Format( "/e,/select,\"{0}\"", path );
+			try { process.Start( ); }
 			catch( Exception x ) { MessageBox.Show( x.Message ); throw; }
 		}
 	}
