@@ -102,10 +102,10 @@ namespace SoundTools
         /// </summary>
         private void browse_Click(object sender, EventArgs e)
         {
-            FolderBrowserDialog ofd = new FolderBrowserDialog();
-            if (ofd.ShowDialog() == DialogResult.OK)
+            FolderBrowserDialog folderDialog = new FolderBrowserDialog();
+            if (folderDialog.ShowDialog() == DialogResult.OK)
             {
-                optDestDir.Text = ofd.SelectedPath;
+                optDestDir.Text = folderDialog.SelectedPath;
                 optDest.Checked = true;
             }
         }
@@ -116,17 +116,17 @@ namespace SoundTools
         /// </summary>
         private void browseSource_Click(object sender, EventArgs e)
         {
-            FolderBrowserDialog ofd = new FolderBrowserDialog();
-            ofd.SelectedPath = param.Get("srcDir", "");
-            if (ofd.ShowDialog() == DialogResult.OK)
+            FolderBrowserDialog folderDialog = new FolderBrowserDialog();
+            folderDialog.SelectedPath = param.Get("srcDir", "");
+            if (folderDialog.ShowDialog() == DialogResult.OK)
             {
-                if (fileSys.isDirectory(ofd.SelectedPath))
+                if (fileSys.isDirectory(folderDialog.SelectedPath))
                 {
                     param.Set("optDestDir", optDestDir.Text);
-                    ScanFolder(ofd.SelectedPath);
+                    ScanFolder(folderDialog.SelectedPath);
                 }
 
-                param.Set("srcDir", ofd.SelectedPath);
+                param.Set("srcDir", folderDialog.SelectedPath);
             }
 
         }
@@ -465,18 +465,18 @@ namespace SoundTools
 
         private void optSourceFormat_changed(object sender, EventArgs e) {
 
-            int sfIdx = 0;
+            int sourceFormatIndex = 0;
             if (optWSS.Checked)
             {
                 config.toolname = "WAVToWSS.exe";
-                sfIdx = 1;
+                sourceFormatIndex = 1;
             }
             else
             {
                 config.toolname = "WSSDecoder.exe";
             }
 
-            param.Set("optSourceFormat", sfIdx.ToString());
+            param.Set("optSourceFormat", sourceFormatIndex.ToString());
 
             cleanList_Click(new object(), EventArgs.Empty);
             updateOptions();
