@@ -274,7 +274,7 @@ namespace SoundTools
         internal void displayStatus(string text, appState state)
         {
 
-            icoStatus.Image = (Image)getStateImage(state);
+            icoStatus.Image = getStateImage(state);
             textStatus.Text = text;
 
             if (config.AttachedConsole)
@@ -578,7 +578,7 @@ namespace SoundTools
                 stdoutBox.AppendText(text + Environment.NewLine);
             }
 
-            icoStatus.Image = (Image)getStateImage(state);
+            icoStatus.Image = getStateImage(state);
             textStatus.Text = text;
         }
 
