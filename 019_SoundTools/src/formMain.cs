@@ -465,11 +465,11 @@ namespace SoundTools
 
         private void optSourceFormat_changed(object sender, EventArgs e) {
 
-            int sourceFormatIndex = 0;
+            int sourceFormatIndex = (int)sourceFormat.WAV;
             if (optWSS.Checked)
             {
                 config.toolname = "WAVToWSS.exe";
-                sourceFormatIndex = 1;
+                sourceFormatIndex = (int)sourceFormat.WSS;
             }
             else
             {
@@ -553,7 +553,7 @@ namespace SoundTools
 
             
             int mode = Common.StringToInt(param.Get("optSourceFormat", "0"));
-            if (mode == 0)
+            if (mode == (int)sourceFormat.WAV)
             {
                 optWAV.Checked = true;
                 config.toolname = "WAVToWSS.exe";
