@@ -739,7 +739,6 @@ namespace SoundTools
             disableUI();
 
             string StartInfoArguments;
-            Process processStdOut;
 
             Process processOrigin = new Process();
             processOrigin.StartInfo.FileName = Path.Combine(Program.WorkDirectory, optWAV.Checked ? "WAVToWSS.exe" :"WSSDecoder.exe");
@@ -751,8 +750,7 @@ namespace SoundTools
             processOrigin.StartInfo.CreateNoWindow = true;
             processOrigin.EnableRaisingEvents = true;
             Logger.Log.DebugFormat("{0}", processOrigin.StartInfo.FileName);
-            processStdOut = processOrigin;
-            processStdOut.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
+            processOrigin.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
 
             for (int i = 0; i < fileTable.Items.Count; i++)
             {
