@@ -804,13 +804,12 @@ namespace SoundTools
                     }
                     StartInfoArguments += string.Format("\"{0}\"", parameter[1]);
 
-                    Process processCreate = new Process();
+                    Process process = new Process();
                     // ProcessStartInfo is a reference type, so every per-file process shares
                     // processOrigin's StartInfo object. Arguments is reassigned before each start
                     // for that reason.
-                    processCreate.StartInfo = processOrigin.StartInfo;
-                    processCreate.EnableRaisingEvents = true;
-                    Process process = processCreate;
+                    process.StartInfo = processOrigin.StartInfo;
+                    process.EnableRaisingEvents = true;
                     process.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
                     process.ErrorDataReceived += new DataReceivedEventHandler(StdErrHandler);
 
