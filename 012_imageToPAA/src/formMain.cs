@@ -482,7 +482,7 @@ namespace imageToPAA
                     "Do you want Steam to verify the integrity of {2}?", Environment.NewLine, Application.ProductName, "DayZ Tools"), @"Cannot start", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
                 if (dialogResult == DialogResult.Yes)
                 {
-                    Process.Start(string.Format("steam://validate/{0}", 233800));
+                    Process.Start(string.Format("steam://validate/{0}", config.ToolsAppId));
                 }
                 // Application.Exit does not end this method, so the settings below are still
                 // loaded before the form closes.
