@@ -491,15 +491,15 @@ namespace imageToPAA
 
             // Settings are stored as the text of bool.ToString ("True"/"False"). Each default here
             // matches what the handlers would write.
-            optSubDirs.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optSubDirs", "False")));
-            optDest.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optDest", "False")));
+            optSubDirs.Checked = Common.StringToBool(param.Get("optSubDirs", "False"));
+            optDest.Checked = Common.StringToBool(param.Get("optDest", "False"));
             optDestDir.Text = param.Get("optDestDir", "");
             // The default True matches the value set in the constructor.
-            optOverride.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optOverride", "True")));
-            optCheckName.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optCheckName", "False")));
-            optJPG.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optJPG", "False")));
-            optPNG.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optPNG", "False")));
-            optTGA.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optTGA", "False")));
+            optOverride.Checked = Common.StringToBool(param.Get("optOverride", "True"));
+            optCheckName.Checked = Common.StringToBool(param.Get("optCheckName", "False"));
+            optJPG.Checked = Common.StringToBool(param.Get("optJPG", "False"));
+            optPNG.Checked = Common.StringToBool(param.Get("optPNG", "False"));
+            optTGA.Checked = Common.StringToBool(param.Get("optTGA", "False"));
 
             // Provide an instance of the IComparer interface to the ListView sorter
             fileTable.ListViewItemSorter = new ListViewColumnSorter();
@@ -587,7 +587,7 @@ namespace imageToPAA
             {
                 param.Set(optDest.Name, optDest.Checked.ToString());
             }
-            optDestDir.Enabled = (optDest.Checked == true) ? true : false;
+            optDestDir.Enabled = optDest.Checked;
         }
 
         private void optSubDirs_CheckedChanged(object sender, EventArgs e)
