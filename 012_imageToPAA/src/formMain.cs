@@ -808,7 +808,7 @@ namespace imageToPAA
                             if (CurrentImage.HasValidDimensions())
                             {
                                 fileTable.Items[i].ForeColor = foregroundOK;
-                                AppendStatus(string.Format(" - Appears to be valid."));
+                                AppendStatus(" - Appears to be valid.");
                             }
                             else
                             {
