@@ -81,11 +81,11 @@ namespace DayzToolsInstaller
                 var srcPath = $@"{wbSrc}{line}";
                 if (srcPath.IsFile())
                 {
-                    FileSys.FileCopy($"{srcPath}", $@"{Game.Path}\{line}", true);
+                    FileSys.FileCopy(srcPath, $@"{Game.Path}\{line}", true);
                 }
                 else if (srcPath.IsDirectory())
                 {
-                    FileSys.DirectoryCopy($"{srcPath}", $@"{Game.Path}\{line}", false);
+                    FileSys.DirectoryCopy(srcPath, $@"{Game.Path}\{line}", false);
                 }
                 else
                 {
