@@ -72,11 +72,11 @@ namespace Utils.GameData
         private static bool IsValidSignatureFile(string path, string keyName)
         {
             var data = File.ReadAllBytes(path);
-            var end = Array.IndexOf(data, (byte)0);
-            if (end < 0 || Encoding.ASCII.GetString(data, 0, end) != keyName || end + 5 > data.Length) return false;
-            var keyLength = BitConverter.ToInt32(data, end + 1);
-            var key = end + 5;
-            return keyLength >= 20 && key + keyLength <= data.Length && Encoding.ASCII.GetString(data, key + 8, 4) == "RSA1";
+            var nameEnd = Array.IndexOf(data, (byte)0);
+            if (nameEnd < 0 || Encoding.ASCII.GetString(data, 0, nameEnd) != keyName || nameEnd + 5 > data.Length) return false;
+            var keyLength = BitConverter.ToInt32(data, nameEnd + 1);
+            var keyStart = nameEnd + 5;
+            return keyLength >= 20 && keyStart + keyLength <= data.Length && Encoding.ASCII.GetString(data, keyStart + 8, 4) == "RSA1";
         }
     }
 }
