@@ -25,7 +25,7 @@ namespace LibCommon
             get { return Path.Combine(InstallDir, IniFile); }
         }
 
-        private static bool _isInitialiazed = false;
+        private static bool _isInitialized = false;
 
         public static string RegistryNode = @"Software\Bohemia Interactive\";
 
@@ -35,7 +35,7 @@ namespace LibCommon
         /// </summary>
         internal static void Init(string path = "")
         {
-            if (_isInitialiazed) return;
+            if (_isInitialized) return;
 
             if(path.IsNullOrEmpty()) GetInstallDir();
             else
@@ -47,7 +47,7 @@ namespace LibCommon
             AppSteamCmd = InstallDir + @"\Libs\SteamCmd\";
             WGet = InstallDir + @"\Libs\WGet\";
 
-            _isInitialiazed = true;
+            _isInitialized = true;
         }
 
         internal static void GetInstallDir()

@@ -22,12 +22,12 @@ namespace LibCommon {
         private static string CfgConversionPatternConsole =>
             ((RootLevel == Level.Debug) ? "%date %thread [%level] [%C.%M]: %message%newline" : CfgConversionPattern);
 
-        private static bool _ouputStart = true;
+        private static bool _outputStart = true;
         public static string CfgFile = @"..\Logs\";
         public static Level RootLevel = Level.Info;
 
         public static void Setup(bool start) {
-            _ouputStart = start;
+            _outputStart = start;
             Setup();
         }
 
@@ -111,7 +111,7 @@ namespace LibCommon {
             // Log must be assigned before Start, which writes through it.
             Log = LogManager.GetLogger("");
 
-            if (_ouputStart) {
+            if (_outputStart) {
                 Start();
             }
         }
@@ -137,11 +137,11 @@ namespace LibCommon {
 
             // Writes one tab-indented line per loaded assembly. EntryPoint prints empty for
             // libraries, which have none.
-            string assmblToString = assemblies.Aggregate("",
+            string loadedAssemblies = assemblies.Aggregate("",
                 (current, assembly) =>
                     current +
                     $"\n\t{assembly.FullName} {assembly.ImageRuntimeVersion} {assembly.EntryPoint}");
-            Log.InfoFormat("Loaded assemblies:{0}", assmblToString);
+            Log.InfoFormat("Loaded assemblies:{0}", loadedAssemblies);
 
             string systemInfo = "";
             systemInfo += $"\n\tSystem/Current dir: {Environment.CurrentDirectory}";

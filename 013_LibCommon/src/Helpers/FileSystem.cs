@@ -170,17 +170,17 @@ namespace LibCommon.Helpers
                 var files = dir.GetFiles();
                 foreach (var file in files)
                 {
-                    var temppath = Path.Combine(destDirName, file.Name);
+                    var destPath = Path.Combine(destDirName, file.Name);
                     // Existing files in the destination are overwritten.
-                    file.CopyTo(temppath, true);
+                    file.CopyTo(destPath, true);
                 }
 
                 if (copySubDirs)
                 {
                     foreach (var subdir in dirs)
                     {
-                        var temppath = Path.Combine(destDirName, subdir.Name);
-                        DirectoryCopy(subdir.FullName, temppath, true);
+                        var destPath = Path.Combine(destDirName, subdir.Name);
+                        DirectoryCopy(subdir.FullName, destPath, true);
                     }
                 }
             }
