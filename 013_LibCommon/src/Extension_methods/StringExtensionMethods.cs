@@ -12,7 +12,7 @@ namespace LibCommon.Extension_methods
         {
             Directory,
             File,
-            Unknow
+            Unknown
         }
 
         private static readonly log4net.ILog _log = log4net.LogManager.GetLogger("");
@@ -217,7 +217,7 @@ namespace LibCommon.Extension_methods
         }
 
         /// <summary>
-        /// File is checked before directory; a path that exists as neither gives Unknow.
+        /// File is checked before directory; a path that exists as neither gives Unknown.
         /// </summary>
         private static PathType GetPathType(this string path)
         {
@@ -227,7 +227,7 @@ namespace LibCommon.Extension_methods
             if (Directory.Exists(path))
                 return PathType.Directory;
 
-            return PathType.Unknow;
+            return PathType.Unknown;
         }
 
         public static bool IsDirectory(this string path)

@@ -92,7 +92,7 @@ namespace LibCommon.Helpers
             {
                 Directory,
                 File,
-                Unknow
+                Unknown
             }
 
             private static PathType GetPathType(string path)
@@ -103,7 +103,7 @@ namespace LibCommon.Helpers
                 if (Directory.Exists(path))
                     return PathType.Directory;
 
-                return PathType.Unknow;
+                return PathType.Unknown;
             }
 
             public static bool IsDirectory(string path)
