@@ -46,7 +46,7 @@ namespace Launcher.Helpers
                 if (!IsStartUpItem) return true;
                 try
                 {
-                    LibCommon.Helpers.Windows.RemovetartUpItem(Key);
+                    LibCommon.Helpers.Windows.RemoveStartUpItem(Key);
                 }
                 catch (Exception)
                 {

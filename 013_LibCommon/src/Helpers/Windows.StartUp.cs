@@ -18,7 +18,7 @@ namespace LibCommon.Helpers {
             }
         }
 
-        public static void RemovetartUpItem(string key) {
+        public static void RemoveStartUpItem(string key) {
             using (var run = Registry.CurrentUser.OpenSubKey(RunKey, true)) {
                 run?.DeleteValue(key, false);
             }
