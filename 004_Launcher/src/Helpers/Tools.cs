@@ -41,7 +41,7 @@ namespace Launcher.Helpers
             internal Registry() : base()
             {
                 FileName = "regedit.exe";
-                WorkingDir = Global.WindDir;
+                WorkingDir = Global.WinDir;
                 SingleInstance = true;
                 RedirectStdOut = true;
                 Elevation = true;

@@ -5,7 +5,7 @@ namespace LibCommon.Helpers
     /// <summary>The system folders; empty where the system has none (under Mono).</summary>
     public static class Global
     {
-        public static string WindDir => Environment.GetFolderPath(Environment.SpecialFolder.Windows);
+        public static string WinDir => Environment.GetFolderPath(Environment.SpecialFolder.Windows);
 
         public static string SysDir => Environment.GetFolderPath(Environment.SpecialFolder.System);
 
