@@ -42,8 +42,7 @@ namespace LibCommon.Helpers
             // For a file, its containing folder is opened instead.
             if (File.Exists(path))
             {
-                var file = System.IO.Path.GetDirectoryName(path);
-                path = file;
+                path = System.IO.Path.GetDirectoryName(path);
             }
 
             process.StartInfo.Arguments = $"\"{path}\"";
