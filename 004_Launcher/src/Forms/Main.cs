@@ -223,7 +223,7 @@ namespace Launcher.Forms
                     Config.WorkDriveLetter,
                     Environment.NewLine,
                     Config.WorkDirPath);
-            var s = string.Empty;
+            var driveSource = string.Empty;
 
             // Drive letter "P" is checked as "P:\". An existing root only means something is
             // mounted there, not that it comes from WorkDirPath.
@@ -234,12 +234,12 @@ namespace Launcher.Forms
                     string.Format(@"The drive {0} is mounted but its configuration seems incorrect.",
                         Config.WorkDriveLetter);
 
-                // A failed mapping lookup is swallowed and leaves s empty. Any exception from the
+                // A failed mapping lookup is swallowed and leaves driveSource empty. Any exception from the
                 // comparison that follows is then also swallowed, and the "seems incorrect"
                 // tooltip stays.
                 try
                 {
-                    s = Microsoft.OneCode.Utilities.
+                    driveSource = Microsoft.OneCode.Utilities.
                         Subst.GetDriveMapping(Config.WorkDriveLetter);
                 }
                 catch
@@ -252,7 +252,7 @@ namespace Launcher.Forms
                     // Both sides go through the same DirectoryInfo and Clean normalization, so
                     // only the resolved source paths are compared, not their spelling.
                     _statusWorkdrive
-                        = s.ToDirectoryInfo().FullName.Clean()
+                        = driveSource.ToDirectoryInfo().FullName.Clean()
                         == Config.WorkDirPath.ToDirectoryInfo().FullName.Clean();
 
                     statusWorkdriveToolTip =
@@ -264,7 +264,7 @@ namespace Launcher.Forms
                             : string.Format("The drive {0} is mounted{1}from {2}{3}and not from {4}",
                                 Config.WorkDriveLetter,
                                 Environment.NewLine,
-                                s.AddQuote(),
+                                driveSource.AddQuote(),
                                 Environment.NewLine,
                                 Config.WorkDirPath.AddQuote());
                 }

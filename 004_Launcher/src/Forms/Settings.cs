@@ -98,14 +98,14 @@ namespace Launcher.Forms
             // choice in Config.MountOnStartup.
             Config.IniSet("Tools", "Mount", Config.MountOnStartup.ToString());
 
-            bool Changed = !checkBoxDriveDefault.Checked;
-            Config.IniSet("ProjectDrive", "User", Changed.BoolToInt().ToString());
+            bool isUserDefined = !checkBoxDriveDefault.Checked;
+            Config.IniSet("ProjectDrive", "User", isUserDefined.BoolToInt().ToString());
             Config.IniSet("ProjectDrive", "Path", textBoxDrivePath.Text);
             // Keeps only the upper-cased first character, e.g. "p:\" is stored as "P".
             Config.IniSet("ProjectDrive", "Letter", comboBoxDriveLetter.Text.GetFirst(1).ToUpper());
 
-            Changed = !checkBoxGameDefault.Checked;
-            Config.IniSet("Game", "User", Changed.BoolToInt().ToString());
+            isUserDefined = !checkBoxGameDefault.Checked;
+            Config.IniSet("Game", "User", isUserDefined.BoolToInt().ToString());
             Config.IniSet("Game", "Path", textBoxGamePath.Text);
 
             if (checkBoxRunOnStartup.Checked)

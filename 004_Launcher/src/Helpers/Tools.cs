@@ -215,11 +215,11 @@ namespace Launcher.Helpers
 
         internal class ObjectBuilder : Process
         {
-                private const string Str = "ObjectBuilder";
+                private const string ToolName = "ObjectBuilder";
                 internal ObjectBuilder() : base()
                 {
-                        FileName = $@"{Config.ToolsBinPath}{Str}\{Str}.exe";
-                        WorkingDir = $@"{Config.ToolsBinPath}{Str}\";
+                        FileName = $@"{Config.ToolsBinPath}{ToolName}\{ToolName}.exe";
+                        WorkingDir = $@"{Config.ToolsBinPath}{ToolName}\";
                         DisplayOutput = false;
                         // Called before Run, so it takes effect before the tool starts.
                         Steam.NoFollow();
@@ -229,13 +229,13 @@ namespace Launcher.Helpers
 
         internal class TerrainBuilder : Process
         {
-                private const string Str = "TerrainBuilder";
+                private const string ToolName = "TerrainBuilder";
                 internal TerrainBuilder() : base()
                 {
                         // This path has no ".exe" suffix. It relies on the shell resolving the
                         // extension, since output is not redirected here.
-                        FileName = $@"{Config.ToolsBinPath}{Str}\{Str}";
-                        WorkingDir = $@"{Config.ToolsBinPath}{Str}\";
+                        FileName = $@"{Config.ToolsBinPath}{ToolName}\{ToolName}";
+                        WorkingDir = $@"{Config.ToolsBinPath}{ToolName}\";
                         DisplayOutput = false;
                         Steam.NoFollow();
                         Run();

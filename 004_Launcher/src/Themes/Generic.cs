@@ -129,21 +129,21 @@ namespace Launcher.Themes
 
             internal static void TabChange(object sender, EventArgs e)
             {
-                TabControl b = (sender as TabControl);
-                LogEvent($"{b?.GetContainerControl()} {b?.Name} - TabChanged - New index {b?.SelectedIndex}");
+                TabControl tabControl = (sender as TabControl);
+                LogEvent($"{tabControl?.GetContainerControl()} {tabControl?.Name} - TabChanged - New index {tabControl?.SelectedIndex}");
             }
 
             internal static void FormMove(object sender, EventArgs e)
             {
-                Form b = (sender as Form);
-                LogEvent($"{b?.GetContainerControl()} {b?.Name}");
+                Form form = (sender as Form);
+                LogEvent($"{form?.GetContainerControl()} {form?.Name}");
             }
 
             /// <summary>
             /// Every handler above routes its text here, and the body does nothing with it, so
             /// these events currently produce no output.
             /// </summary>
-            private static void LogEvent(string e)
+            private static void LogEvent(string message)
             {
             }
         }
