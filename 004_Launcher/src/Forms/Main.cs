@@ -531,13 +531,13 @@ namespace Launcher.Forms
             if(key == Keys.Shift)
             {
                 // PowerShell
-                Launcher.Helpers.Tools.Ps ps = new Launcher.Helpers.Tools.Ps(
+                new Launcher.Helpers.Tools.Ps(
                     Config.ToolsBinPath);
             }
             else
             {
                 // Cmd
-                Launcher.Helpers.Tools.Cmd cmd = new Launcher.Helpers.Tools.Cmd(
+                new Launcher.Helpers.Tools.Cmd(
                     Config.ToolsBinPath);
             }
         }
@@ -548,13 +548,13 @@ namespace Launcher.Forms
             if(key == Keys.Shift)
             {
                 // PowerShell
-                Launcher.Helpers.Tools.Ps ps = new Launcher.Helpers.Tools.Ps(
+                new Launcher.Helpers.Tools.Ps(
                     Config.WorkDirPath);
             }
             else
             {
                 // Cmd
-                Launcher.Helpers.Tools.Cmd cmd = new Launcher.Helpers.Tools.Cmd(
+                new Launcher.Helpers.Tools.Cmd(
                     Config.WorkDirPath);
             }
         }
@@ -621,43 +621,43 @@ namespace Launcher.Forms
         private void buttonWorkbench_Click(object sender, EventArgs e)
         {
             LibCommon.Helpers.Steam.NoFollow();
-            Launcher.Helpers.Tools.Workbench wb = new Launcher.Helpers.Tools.Workbench();
+            new Launcher.Helpers.Tools.Workbench();
         }
         // =====================================================================
         private void buttonObjectBuilder_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.ObjectBuilder ob = new Launcher.Helpers.Tools.ObjectBuilder();
+            new Launcher.Helpers.Tools.ObjectBuilder();
         }
         // =====================================================================
         private void buttonAddonBuilder_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple ab = new Launcher.Helpers.Tools.Simple("AddonBuilder");
+            new Launcher.Helpers.Tools.Simple("AddonBuilder");
         }
         // =====================================================================
         private void buttonTerrainBuilder_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.TerrainBuilder tb = new Launcher.Helpers.Tools.TerrainBuilder();
+            new Launcher.Helpers.Tools.TerrainBuilder();
         }
         // =====================================================================
         private void buttonTerrrainProcessor_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple tp = new Launcher.Helpers.Tools.Simple("TerrainProcessor");
+            new Launcher.Helpers.Tools.Simple("TerrainProcessor");
         }
         // =====================================================================
         private void buttonPublisher_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple p = new Launcher.Helpers.Tools.Simple("Publisher");
+            new Launcher.Helpers.Tools.Simple("Publisher");
         }
         // =====================================================================
         private void buttonCeEditor_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple ce = new Launcher.Helpers.Tools.Simple("CeEditor");
+            new Launcher.Helpers.Tools.Simple("CeEditor");
         }
 
 // -----------
         private void buttonBankRev_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple bt = new Launcher.Helpers.Tools.Simple("BankRevGui", @"PboUtils",
+            new Launcher.Helpers.Tools.Simple("BankRevGui", @"PboUtils",
                 new[] {""});
         }
         private void buttonBankRevFolder_Click(object sender, EventArgs e)
@@ -667,7 +667,7 @@ namespace Launcher.Forms
 // -----------
         private void buttonImageToPaa_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple itp = new Launcher.Helpers.Tools.Simple("ImageToPAAGui", @"ImageToPAA",
+            new Launcher.Helpers.Tools.Simple("ImageToPAAGui", @"ImageToPAA",
                 new[] {""});
         }
         private void buttonImageToPaaFolder_Click(object sender, EventArgs e)
@@ -688,7 +688,7 @@ namespace Launcher.Forms
         // -----------
         private void buttonBrivaVia_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple du = new Launcher.Helpers.Tools.Simple("BrivaVia");
+            new Launcher.Helpers.Tools.Simple("BrivaVia");
         }
         private void buttonBrivaViaFodler_Click(object sender, EventArgs e)
         {
@@ -697,7 +697,7 @@ namespace Launcher.Forms
         // -----------
         private void buttonTexView_Click(object sender, EventArgs e)
         {
-            Launcher.Helpers.Tools.Simple tv = new Launcher.Helpers.Tools.Simple("TexView", @"ImageToPAA",
+            new Launcher.Helpers.Tools.Simple("TexView", @"ImageToPAA",
                 new[] {""});
         }
         private void buttonTexViewFolder_Click(object sender, EventArgs e)
