@@ -217,7 +217,7 @@ namespace Launcher.Forms
         {
             // The value depends only on which radio raised the event, not on whether it is now
             // checked.
-            Config.MountOnStartup = (sender == (object)mountTools) ? 1 : 0;
+            Config.MountOnStartup = (sender == mountTools) ? 1 : 0;
         }
 
         private void buttonGameBrowse_Click(object sender, EventArgs e)
