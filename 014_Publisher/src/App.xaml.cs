@@ -72,10 +72,10 @@ namespace Publisher
         private static bool CheckPrerequirementsUI()
         {
             PrerequirementsVerifier prerequirementsVerifier = new PrerequirementsVerifier(new WindowsRegistryReader());
-            PrerequirementsStatus prerequirements_Satatus = prerequirementsVerifier.DetectPrerequirements();
+            PrerequirementsStatus prerequirementsStatus = prerequirementsVerifier.DetectPrerequirements();
 
 
-            if (prerequirements_Satatus.IsVisualCRuntimeOk)
+            if (prerequirementsStatus.IsVisualCRuntimeOk)
             {
                 return true;
             }
@@ -83,12 +83,12 @@ namespace Publisher
             StringBuilder textCombiner = new StringBuilder();
             textCombiner.AppendLine(Strings.MissingPrerequirements_Body_BeforeList);
 
-            if (!prerequirements_Satatus.VisualCRuntime2010_X86_Installed)
+            if (!prerequirementsStatus.VisualCRuntime2010_X86_Installed)
             {
                 textCombiner.Append("- ").AppendLine(Strings.VcRedist2010X86);
             }
 
-            if (!prerequirements_Satatus.VisualCRuntime2013_X86_Installed)
+            if (!prerequirementsStatus.VisualCRuntime2013_X86_Installed)
             {
                 textCombiner.Append("- ").AppendLine(Strings.VcRedist2013X86);
             }

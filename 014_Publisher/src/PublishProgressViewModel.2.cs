@@ -65,7 +65,7 @@ namespace Publisher
 
         private readonly IContext _context;
 
-        private readonly WorkshopItemViewModel _workshopItemViewModelViewModel;
+        private readonly WorkshopItemViewModel _workshopItemViewModel;
 
         private readonly PublishingWorker _publishingWorker;
 
@@ -92,7 +92,7 @@ namespace Publisher
             if (workshopItemViewModel == null) throw new ArgumentNullException("workshopItemViewModel");
             if (modContentProcessors == null) throw new ArgumentNullException("modContentProcessors");
 
-            _workshopItemViewModelViewModel = workshopItemViewModel;
+            _workshopItemViewModel = workshopItemViewModel;
             _context = context;
             _steamFacade = steamFacade;
 
@@ -150,7 +150,7 @@ namespace Publisher
 
             // A PublishedId of 0 means the item was never uploaded, so this run creates a new
             // item. Any other value means the run updates an existing item.
-            IsPublish = _workshopItemViewModelViewModel.PublishedId == 0;
+            IsPublish = _workshopItemViewModel.PublishedId == 0;
 
             IsUpdate = !(IsPublish);
 
@@ -462,17 +462,17 @@ namespace Publisher
                           // Default case.
                           if (exc.InnerException is SteamAsyncOperationFailedException)
                           {
-                              var sex = (SteamAsyncOperationFailedException)exc.InnerException;
+                              var steamError = (SteamAsyncOperationFailedException)exc.InnerException;
 
-                              Logger.Error(sex);
+                              Logger.Error(steamError);
 
                               // Codes missing from the registry, such as 68 or anything above 104,
                               // show a fixed fallback text.
-                              string errorDesc = SteamErrorRegistry.Errors.ContainsKey(sex.SteamErrorCode) ? SteamErrorRegistry.Errors[sex.SteamErrorCode] : "Description not avaialble";
+                              string errorDesc = SteamErrorRegistry.Errors.ContainsKey(steamError.SteamErrorCode) ? SteamErrorRegistry.Errors[steamError.SteamErrorCode] : "Description not avaialble";
 
                               _connectionChecker.StopChecking();
 
-                              _context.Invoke(() => ModernMessageBox.Show(MessageBoxTemplates.SteamFailure, sex.SteamErrorCode, errorDesc));
+                              _context.Invoke(() => ModernMessageBox.Show(MessageBoxTemplates.SteamFailure, steamError.SteamErrorCode, errorDesc));
                           }
                           else
                           {
@@ -573,7 +573,7 @@ namespace Publisher
 
         protected virtual void OnPublishCompleted()
         {
-            _workshopItemViewModelViewModel.Changed = false;
+            _workshopItemViewModel.Changed = false;
 
             IsCompletedSuccessfully = true;
         }

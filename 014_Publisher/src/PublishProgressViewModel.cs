@@ -47,7 +47,7 @@ namespace Publisher
       private readonly NotifyingProperty<string> PublishProgressStatusProperty = N.Create<string>("PublishProgressStatus", null);
       private readonly PublishingWorker _publishingWorker;
       private readonly ISteamFacade _steamFacade;
-      private readonly WorkshopItemViewModel _workshopItemViewModelViewModel;
+      private readonly WorkshopItemViewModel _workshopItemViewModel;
       private ulong _publishedId;
       private ImageSource _previewImage;
 
@@ -78,7 +78,7 @@ namespace Publisher
             throw new ArgumentNullException("modContentProcessors");
          }
 
-         _workshopItemViewModelViewModel = workshopItemViewModel;
+         _workshopItemViewModel = workshopItemViewModel;
          _context = context;
          _steamFacade = steamFacade;
          // Only this assignment decides the final _context, so a null argument never leaves it
@@ -139,7 +139,7 @@ namespace Publisher
 
          // A PublishedId of 0 means the item has never been published, so this run creates it. Any
          // other value means an update.
-         IsPublish = _workshopItemViewModelViewModel.PublishedId == 0;
+         IsPublish = _workshopItemViewModel.PublishedId == 0;
          IsUpdate = !IsPublish;
          // Change notes are shown only when updating and the content part is selected, for example
          // an update that re-uploads content.
@@ -513,16 +513,16 @@ namespace Publisher
                      // PublishingException shows its own message.
                      if (ex.InnerException is SteamAsyncOperationFailedException)
                      {
-                        var sex = (SteamAsyncOperationFailedException)ex.InnerException;
-                        Logger.Error(sex);
+                        var steamError = (SteamAsyncOperationFailedException)ex.InnerException;
+                        Logger.Error(steamError);
                         // Codes missing from the registry get a fixed fallback text instead of
                         // throwing KeyNotFoundException.
-                        var errorDesc = SteamErrorRegistry.Errors.ContainsKey(sex.SteamErrorCode)
-                                           ? SteamErrorRegistry.Errors[sex.SteamErrorCode]
+                        var errorDesc = SteamErrorRegistry.Errors.ContainsKey(steamError.SteamErrorCode)
+                                           ? SteamErrorRegistry.Errors[steamError.SteamErrorCode]
                                            : "Description not avaialble";
 
                         _connectionChecker.StopChecking();
-                        _context.Invoke(() => ModernMessageBox.Show(MessageBoxTemplates.SteamFailure, sex.SteamErrorCode, errorDesc));
+                        _context.Invoke(() => ModernMessageBox.Show(MessageBoxTemplates.SteamFailure, steamError.SteamErrorCode, errorDesc));
                      }
                      else
                      {
@@ -604,7 +604,7 @@ namespace Publisher
 
       protected virtual void OnPublishCompleted()
       {
-         _workshopItemViewModelViewModel.Changed = false;
+         _workshopItemViewModel.Changed = false;
          IsCompletedSuccessfully = true;
       }
 

@@ -37,8 +37,8 @@ namespace Publisher.Views
 
             if (button != null)
             {
-                var originalPostition = TextBox.SelectionStart;
-                var orignalLength = TextBox.SelectionLength;
+                var originalPosition = TextBox.SelectionStart;
+                var originalLength = TextBox.SelectionLength;
 
                 // Wraps the selection in a bracketed tag pair named by the button's Tag. For Tag
                 // "b" and selection "hi" this gives "[b]hi[/b]"; an empty selection gives
@@ -48,8 +48,8 @@ namespace Publisher.Views
                 // Skips the opening tag, which is its name plus two brackets, so the original text
                 // is selected again inside the pair. For "b" the selection moves 3 characters
                 // right.
-                TextBox.SelectionStart = originalPostition + ((string)button.Tag).Length + 2;
-                TextBox.SelectionLength = orignalLength;
+                TextBox.SelectionStart = originalPosition + ((string)button.Tag).Length + 2;
+                TextBox.SelectionLength = originalLength;
 
                 // Returns focus to the text so typing continues after a toolbar click.
                 TextBox.Focus();
