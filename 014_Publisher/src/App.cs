@@ -37,8 +37,7 @@ namespace Publisher
 
             // Both calls must use the same ID, so change them together.
             Helpers.ForceSteamAppId(107410);
-            AppIdHelper appIdHelper = new AppIdHelper();
-            appIdHelper.Load(107410);
+            new AppIdHelper().Load(107410);
 
             // These handlers are attached only after the steps above, so an exception thrown
             // earlier in the constructor is not logged by them.

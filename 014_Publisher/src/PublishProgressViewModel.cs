@@ -96,14 +96,8 @@ namespace Publisher
             imageGenerator = new PreviewImageGenerator(bitmapPreview);
          }
 
-         var modContentHandlers = modContentProcessors;
-         // Explicit cast: the view model passed in must also implement IPublishedItem, or
-         // construction throws InvalidCastException.
-         var item = (IPublishedItem)workshopItemViewModel;
-         var imagePreviewGenerator = imageGenerator;
-         var steam = steamFacade;
          var checker = maliciousChecker ?? new MaliciousFilesChecker();
-         _publishingWorker = new PublishingWorker(modContentHandlers, item, imagePreviewGenerator, steam, checker, this, Settings.Default.UseDefaultTempDir ? null : Settings.Default.TempDir);
+         _publishingWorker = new PublishingWorker(modContentProcessors, workshopItemViewModel, imageGenerator, steamFacade, checker, this, Settings.Default.UseDefaultTempDir ? null : Settings.Default.TempDir);
 
          // Snapshot of the item at construction. ToList copies the tags, so later edits to the
          // source view model do not reach this description. Name must not be null, because Trim is
