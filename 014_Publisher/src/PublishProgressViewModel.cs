@@ -499,7 +499,7 @@ namespace Publisher
             // Each known exception type gets its own message template. Anything unmatched falls to
             // Default with the general error.
             Switch.Create(exc)
-               .Case<NotEnoughDiskSpaceException>(ex => HandleNotEnoughSpace((ulong)BytesSizeConverterHelper.BytesToMegabytesUInt32(ex.AvailableSpace), ex.DiskRoot, (ulong)BytesSizeConverterHelper.BytesToMegabytesUInt32(ex.RequiredSpace)))
+               .Case<NotEnoughDiskSpaceException>(ex => HandleNotEnoughSpace(BytesSizeConverterHelper.BytesToMegabytesUInt32(ex.AvailableSpace), ex.DiskRoot, BytesSizeConverterHelper.BytesToMegabytesUInt32(ex.RequiredSpace)))
                .Case<PublishingException>(
                ex =>
                   {

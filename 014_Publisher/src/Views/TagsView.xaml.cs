@@ -206,7 +206,7 @@ namespace Publisher.Views
             // ARGB hex. The leading 3F gives about 25% opacity, about 63 of 255. DragLeave and
             // Drop reset the colour.
             var brush = (System.Windows.Media.Brush)converter.ConvertFromString("#3FB8860B");
-            ((ListBox)sender).Background = brush;
+            lb.Background = brush;
 
             e.Effects = DragDropEffects.Move;
         }
