@@ -326,8 +326,8 @@ namespace Publisher
 
                 _steamApi = new LockedWrapper<ISteamAPIWrap>(new SteamAPIWrap());
 
-                var i = _steamApi.Do(api => api.Init(cfg));
-                switch (i)
+                var initResult = _steamApi.Do(api => api.Init(cfg));
+                switch (initResult)
                 {
                     case InitResult.SteamNotRunning: return SteamInitStatus.SteamIsNotRunning;
                     case InitResult.Failed:
@@ -336,7 +336,7 @@ namespace Publisher
                     default:
                         Logger.Debug("Steam is up");
                         IsSteamInitialized = true;
-                        IsSteamOnline = i == InitResult.Online;
+                        IsSteamOnline = initResult == InitResult.Online;
                         // The nickname is read once here so UI code can display it without calling
                         // into the Steam layer.
                         CachedNickName = NickName;
@@ -378,8 +378,8 @@ namespace Publisher
 
             // Runs on a thread-pool thread, not the UI context, so SteamInitialized subscribers
             // must marshal themselves. A faulted init task is reported as an initialization failure.
-            _steamInitTask.ContinueWith((predeceasingTask) => {
-                OnSteamInitialized(new SteamInitializedEventArgs(predeceasingTask.IsFaulted ? SteamInitStatus.SteamInitializationFailed : predeceasingTask.Result));
+            _steamInitTask.ContinueWith((initTask) => {
+                OnSteamInitialized(new SteamInitializedEventArgs(initTask.IsFaulted ? SteamInitStatus.SteamInitializationFailed : initTask.Result));
             });
 
             _steamInitTask.Start();
