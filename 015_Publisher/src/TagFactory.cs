@@ -162,10 +162,10 @@ namespace Publisher
 		/// <summary>
 		/// An empty params array means the group applies to all item types.
 		/// </summary>
-		public TagGroup(string name, params ArmaWorkshopItemType[] mod)
+		public TagGroup(string name, params ArmaWorkshopItemType[] itemTypes)
 		{
 			GroupName = name;
-			ApplicableForItemTypes = mod;
+			ApplicableForItemTypes = itemTypes;
 		}
 
 		#region Implementation of ITagGroup
