@@ -10,10 +10,10 @@ namespace SharedResources
         /// With no item types passed, params gives an empty array, which makes the group apply to
         /// every item type.
         /// </summary>
-        public TagGroup(string name, params DayZWorkshopItemType[] mod)
+        public TagGroup(string name, params DayZWorkshopItemType[] itemTypes)
         {
             GroupName = name;
-            ApplicableForItemTypes = mod;
+            ApplicableForItemTypes = itemTypes;
         }
 
         public string GroupName { get; set; }
