@@ -8,7 +8,7 @@ namespace Publisher
         public const string AddonTagName = "Addon";
         public const string ScenarioTagName = "Scenario";
         public const string ModTagName = "Mod";
-        public const string CampaingTagName = "Campaign";
+        public const string CampaignTagName = "Campaign";
         public const string CompositionTagName = "Composition";
         /// <summary>
         /// These two values name review tags, not content types.

@@ -118,7 +118,7 @@ namespace SharedResources
         public const string AddonTagName = "Addon";
         public const string ScenarioTagName = "Scenario";
         public const string ModTagName = "Mod";
-        public const string CampaingTagName = "Campaign";
+        public const string CampaignTagName = "Campaign";
         public const string TagReviewTagName = "Tag Review";
         public const string ContentReviewTagName = "Content Review";
     }

@@ -19,7 +19,7 @@ namespace Publisher
         {
             { ArmaWorkshopItemType.Mod, TagNames.ModTagName },
             { ArmaWorkshopItemType.Scenario, TagNames.ScenarioTagName },
-            { ArmaWorkshopItemType.Campaign, TagNames.CampaingTagName },
+            { ArmaWorkshopItemType.Campaign, TagNames.CampaignTagName },
             { ArmaWorkshopItemType.Composition, TagNames.CompositionTagName },
         };
 
