@@ -57,7 +57,7 @@ namespace PublisherCmd
             // Reset so a stale title from an earlier call cannot pass the check.
             _itemName = null;
 
-            var cheker = new MaliciousFilesChecker();
+            var checker = new MaliciousFilesChecker();
             var reporter = new ConsoleStatusReporter();
             _request = _publisherSteamFacade.RequestDetails(steamId);
             // Released by either the received or the failed event. On failure _itemName stays null
@@ -98,7 +98,7 @@ namespace PublisherCmd
                 ContentPath = path,
                 ChangeNotes = changeLog,
                 ItemTitle = _itemName
-            }, path, _publisherSteamFacade, cheker, reporter);
+            }, path, _publisherSteamFacade, checker, reporter);
 
             await publishingWorker.PublishWorkshopItemAsync();
         }
