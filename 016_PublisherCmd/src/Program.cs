@@ -132,7 +132,7 @@ namespace PublisherCmd
                 {
                     throw new TerminalErrorException(
                         string.Format("Change load change note from file '{0}':\n{1}", updateArgs.ChangeFile, ex.Message),
-                        ProgramExitCode.ChangeNotFileUnableToAccess);
+                        ProgramExitCode.ChangeNoteFileUnableToAccess);
                 }
             }
 

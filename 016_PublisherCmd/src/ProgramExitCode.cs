@@ -8,7 +8,7 @@ namespace PublisherCmd
     {
         FatalError = 3,
         EmptyChangeNote = 4,
-        ChangeNotFileUnableToAccess = 5,
+        ChangeNoteFileUnableToAccess = 5,
         DetailRequestFailed = 6,
         ModTagNotFound = 7,
     }
