@@ -27,7 +27,7 @@ namespace SharedResources
         private readonly string _appId;
         private readonly string _appDataPath;
 
-        private EventWaitHandle _firstInstancEventHandler;
+        private EventWaitHandle _singleInstanceEvent;
         protected ILog Logger { get; private set; }
 
         public event EventHandler<InstanceAlreadyRunningEventArgs> AnotherInstanceAlreadyRunning;
@@ -70,7 +70,7 @@ namespace SharedResources
 
             // This calls the virtual LogAdditionalStartupInfo from the constructor, so an override
             // runs before the derived class's constructor body has set its fields.
-            LogSystemInformations();
+            LogSystemInformation();
         }
 
         private string GetAppDataLocal(string applicationDataDirName)
@@ -110,7 +110,7 @@ namespace SharedResources
         {
             // Closes only this process's handle. The named event stays alive while any other
             // process still holds one.
-            if (_firstInstancEventHandler != null) _firstInstancEventHandler.Close();
+            if (_singleInstanceEvent != null) _singleInstanceEvent.Close();
         }
 
         protected void EnsureOneInstance()
@@ -119,21 +119,21 @@ namespace SharedResources
             // The event is named by _appId, so it is shared across processes and createdNew is
             // true only for the first one to create it. The field keeps the handle open while this
             // instance runs.
-            _firstInstancEventHandler = new EventWaitHandle(false, EventResetMode.ManualReset, _appId, out createdNew);
+            _singleInstanceEvent = new EventWaitHandle(false, EventResetMode.ManualReset, _appId, out createdNew);
 
             if (createdNew)
             {
-                _firstInstancEventHandler.Set();
+                _singleInstanceEvent.Set();
                 return;
             }
 
-            LocateAndActiveOtherWindow();
+            LocateAndActivateOtherWindow();
             Logger.Info("Another instance is already running.");
             // Ends the process at once, so no later startup code runs in the second instance.
             Environment.Exit(0);
         }
 
-        private void LocateAndActiveOtherWindow()
+        private void LocateAndActivateOtherWindow()
         {
             // Other instances are found by process name, not by _appId. If only this process has
             // that name, the event is not raised and no window is activated.
@@ -145,14 +145,14 @@ namespace SharedResources
 
             // Takes the first other process with the same name. A process with no main window
             // handle is left alone.
-            Process firstServer = processes.FirstOrDefault(p => p.Id != Process.GetCurrentProcess().Id);
-            if (firstServer != null && firstServer.MainWindowHandle != IntPtr.Zero)
+            Process otherInstance = processes.FirstOrDefault(p => p.Id != Process.GetCurrentProcess().Id);
+            if (otherInstance != null && otherInstance.MainWindowHandle != IntPtr.Zero)
             {
-                WindowFocusHelper.ActivateProcessMainWindow(firstServer);
+                WindowFocusHelper.ActivateProcessMainWindow(otherInstance);
             }
         }
 
-        private void LogSystemInformations()
+        private void LogSystemInformation()
         {
             try
             {
