@@ -200,7 +200,7 @@ namespace SharedResources
         /// Receives the device scale factors. It is only called when settings were loaded and the
         /// window has a composition target.
         /// </summary>
-        protected virtual void UpdateWindowConstrains(double dpiScaleX, double dpiScaleY)
+        protected virtual void UpdateWindowConstraints(double dpiScaleX, double dpiScaleY)
         {
 
         }
@@ -223,7 +223,7 @@ namespace SharedResources
                 if (source != null && source.CompositionTarget != null)
                 {
                     DpiScale = new Size(source.CompositionTarget.TransformToDevice.M11, source.CompositionTarget.TransformToDevice.M22);
-                    UpdateWindowConstrains(source.CompositionTarget.TransformToDevice.M11,
+                    UpdateWindowConstraints(source.CompositionTarget.TransformToDevice.M11,
                         source.CompositionTarget.TransformToDevice.M22);
                 }
 

@@ -86,8 +86,8 @@ namespace SharedResources
 
                           // One handler serves both events; it reads IsActive rather than assuming
                           // which event fired.
-                          OwnerWin.Activated += OnOwnerWinOnActivated;
-                          OwnerWin.Deactivated += OnOwnerWinOnActivated;
+                          OwnerWin.Activated += OnOwnerActivationChanged;
+                          OwnerWin.Deactivated += OnOwnerActivationChanged;
 
                           OwnerWin.StateChanged += (sender, args) => UpdateCaptionButtons();
 
@@ -248,7 +248,7 @@ namespace SharedResources
                                          };
         }
 
-        void OnOwnerWinOnActivated(object sender, EventArgs args)
+        void OnOwnerActivationChanged(object sender, EventArgs args)
         {
             IsWindowActive = OwnerWin.IsActive;
         }
