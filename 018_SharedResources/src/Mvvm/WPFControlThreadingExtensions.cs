@@ -8,10 +8,10 @@ namespace SharedResources.Mvvm
         /// <summary>
         /// Runs the action at once on the calling thread before returning.
         /// </summary>
-        public static void InvokeIfRequired(this Dispatcher disp, System.Action dotIt
+        public static void InvokeIfRequired(this Dispatcher dispatcher, System.Action action
 , DispatcherPriority priority)
         {
-            dotIt();
+            action();
         }
 
     }
