@@ -27,7 +27,7 @@ namespace SharedResources
 			}
 		}
 
-		public PrerequirementsStatus(bool visualCRuntime2010X86Installed, string visualCRuntime2010X86Version, bool visualCRuntime2012X86Installed, string visualCRuntime2012X86Version, bool isIsVisualCRuntime2012X86DevDiv,
+		public PrerequirementsStatus(bool visualCRuntime2010X86Installed, string visualCRuntime2010X86Version, bool visualCRuntime2012X86Installed, string visualCRuntime2012X86Version, bool isVisualCRuntime2012X86DevDiv,
 			bool visualCRuntime2013X86Installed = false, string visualCRuntime2013X86Version = null, bool isVisualCRuntime2013X86DevDiv = false)
 		{
 			VisualCRuntime2013_X86_Installed = visualCRuntime2013X86Installed;
@@ -37,7 +37,7 @@ namespace SharedResources
 			VisualCRuntime2010_X86_Version = visualCRuntime2010X86Version;
 			VisualCRuntime2012_X86_Installed = visualCRuntime2012X86Installed;
 			VisualCRuntime2012_X86_Version = visualCRuntime2012X86Version;
-			IsVisualCRuntime2012_X86_IsDevDiv = isIsVisualCRuntime2012X86DevDiv;
+			IsVisualCRuntime2012_X86_IsDevDiv = isVisualCRuntime2012X86DevDiv;
 		}
 	}
 
