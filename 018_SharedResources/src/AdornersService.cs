@@ -130,10 +130,9 @@ namespace SharedResources
                 adornerLayer = GetAdornerLayer(adornedElement as FrameworkElement);
             }
             
-            var layer = adornerLayer;
             // Without a layer nothing is attached. The public UpdateAdorner overload can be called
             // again once the element sits under a decorator.
-            if (layer == null)
+            if (adornerLayer == null)
             {
                 adornedElement.UpdateLayout();
                 return;
@@ -147,7 +146,7 @@ namespace SharedResources
                 {
                     // Focusable is off so the overlay Control does not take keyboard focus.
                     var adorner = new ControlAdorner(adornedElement){ Child = new Control { Template = controlTemplate, Focusable = false}};
-                    layer.Add(adorner);
+                    adornerLayer.Add(adorner);
                     SetActiveAdorner(adornedElement, adorner);
                 }
             }
@@ -160,7 +159,7 @@ namespace SharedResources
                 else
                 {
                     adornerToUpdate.Child = null;
-                    layer.Remove(adornerToUpdate);
+                    adornerLayer.Remove(adornerToUpdate);
                     SetActiveAdorner(adornedElement, null);
                 }
             }

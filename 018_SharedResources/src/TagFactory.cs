@@ -52,7 +52,7 @@ namespace SharedResources
         /// </summary>
         private static ITagGroup CreateDefaultTags()
         {
-            var tags = new TagGroup("Mod Type", DayZWorkshopItemType.Mod)
+            return new TagGroup("Mod Type", DayZWorkshopItemType.Mod)
             {
                 Tags = new List<ITag>
                 {
@@ -60,7 +60,6 @@ namespace SharedResources
                     new Tag(TagNames.ModTagName, ""),
                 }
             };
-            return tags;
         }
         /// <summary>
         /// Lazy iterator: nothing here runs until enumeration, and it runs again on every
