@@ -42,7 +42,7 @@ namespace SteamLayerWrap
         private AuthorNameServiceWrap _authorNameService;
         private ServerRulesManagerWrap _serverRulesService;
         private ServerFavoritesServiceWrap _serverFavoritesService;
-        private bool _shutingDown;
+        private bool _shuttingDown;
 
         public virtual unsafe void Shutdown()
         {
@@ -52,7 +52,7 @@ namespace SteamLayerWrap
             {
                 // The flag is set before the native shutdown so that any later Simulate call under
                 // this lock skips the native call.
-                this._shutingDown = true;
+                this._shuttingDown = true;
                 NativeMethods.ShutdownSteamAPI(SteamApiHandle.op_PointerDereference(this._steamApi));
                 // After shutdown SteamApps returns null; callers must not keep using the wrapper
                 // they got before.
@@ -224,7 +224,7 @@ namespace SteamLayerWrap
             {
                 // Once Shutdown has run, ticks become no-ops instead of touching a shut-down
                 // native object.
-                if (!this._shutingDown)
+                if (!this._shuttingDown)
                 {
                     NativeMethods.RunSimulate(SteamApiHandle.op_PointerDereference(this._steamApi));
                 }
@@ -234,7 +234,7 @@ namespace SteamLayerWrap
         public virtual unsafe int GetSubscribedItemsCount()
         {
             // Unlike Simulate and Shutdown, this and the calls below take no lock and do not check
-            // _shutingDown.
+            // _shuttingDown.
             return NativeMethods.GetSubscribedItemsCount(SteamApiHandle.op_PointerDereference(this._steamApi));
         }
 
