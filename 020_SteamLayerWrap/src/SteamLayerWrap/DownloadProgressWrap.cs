@@ -33,9 +33,7 @@ namespace SteamLayerWrap
         /// </summary>
         public string LogDump()
         {
-            var d = total;
-            var i = done;
-            return string.Format("[Total]={0}, [Done]={1}", d, i);
+            return string.Format("[Total]={0}, [Done]={1}", total, done);
         }
     	
         public ulong Total
@@ -51,9 +49,7 @@ namespace SteamLayerWrap
 
         public override string ToString()
         {
-            var d = total;
-            var i = done;
-            return string.Format("[Total]={0} B, [Done]={1} B", d, i);
+            return string.Format("[Total]={0} B, [Done]={1} B", total, done);
         }
     }
 }

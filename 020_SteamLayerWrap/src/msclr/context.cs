@@ -85,8 +85,7 @@ namespace msclr
 			/// </summary>
 			public unsafe UnicodeStringMarshaler(char** _to_object, string _from_object)
 			{
-				IntPtr ip = Marshal.StringToHGlobalUni(_from_object);
-				_ip = ip;
+				_ip = Marshal.StringToHGlobalUni(_from_object);
 				*_to_object = (char*)_ip.ToPointer();
 			}
 
