@@ -54,7 +54,7 @@ Class commandLine
         End If
 
 
-        steamcmd.compiler_dev = _process
+        steamcmd.steamcmdProcess = _process
         _process.StartInfo.FileName = "steamcmd.exe"
         _process.StartInfo.WorkingDirectory = arma3tools_common.configuration.currentPath
         ' force_install_dir has to come before app_update, and +quit is appended last.

@@ -53,7 +53,7 @@ Public Class main
         End If
         logger.Info("Enter command line mode")
         Dim unattended As New commandLine()
-        Dim run As Process = steamcmd.compiler_dev
+        Dim run As Process = steamcmd.steamcmdProcess
         Threading.Tasks.Task.Run(Sub()
                                      run.WaitForExit()
                                      Threading.SpinWait.SpinUntil(Function() steamcmd.jobDone, 10000)

@@ -6,7 +6,7 @@ Public Class steamcmd
     Public Shared compiler_StandardOutput As IO.StreamWriter
     Public Shared compiler_StandardError As IO.StreamWriter
 
-    Public Shared compiler_dev As Process
+    Public Shared steamcmdProcess As Process
     Public Shared compiler_sta As New Process()
 
     Private Shared logSteamCMD_d = gameupdater.init.vars.INSTALLDIR & "\Logs\" & My.Application.Info.AssemblyName & "Arma 3" & logExtension
@@ -28,33 +28,33 @@ Public Class steamcmd
         debug.write("Preparing SteamCMD", "INFO", False)
 
 
-        compiler_dev = New Process()
-        compiler_dev.StartInfo.FileName = "steamcmd.exe"
-        compiler_dev.StartInfo.WorkingDirectory = currentPath
-        compiler_dev.StartInfo.Arguments = "+app_info_print " & appid & " +quit"
+        steamcmdProcess = New Process()
+        steamcmdProcess.StartInfo.FileName = "steamcmd.exe"
+        steamcmdProcess.StartInfo.WorkingDirectory = currentPath
+        steamcmdProcess.StartInfo.Arguments = "+app_info_print " & appid & " +quit"
         ' Redirecting the streams requires UseShellExecute to be False.
-        compiler_dev.StartInfo.UseShellExecute = False
-        compiler_dev.StartInfo.RedirectStandardOutput = True
-        compiler_dev.StartInfo.RedirectStandardError = True
-        compiler_dev.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        compiler_dev.EnableRaisingEvents = True
+        steamcmdProcess.StartInfo.UseShellExecute = False
+        steamcmdProcess.StartInfo.RedirectStandardOutput = True
+        steamcmdProcess.StartInfo.RedirectStandardError = True
+        steamcmdProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+        steamcmdProcess.EnableRaisingEvents = True
 
 
-        compiler_dev.Start()
-        compiler_dev.BeginErrorReadLine()
+        steamcmdProcess.Start()
+        steamcmdProcess.BeginErrorReadLine()
 
         main.l_status.Text = "Updating SteamCMD"
 
-        debug.write("Start: [FileName=" + compiler_dev.StartInfo.FileName + ", WorkingDirectory=" + compiler_dev.StartInfo.WorkingDirectory, "INFO", False)
+        debug.write("Start: [FileName=" + steamcmdProcess.StartInfo.FileName + ", WorkingDirectory=" + steamcmdProcess.StartInfo.WorkingDirectory, "INFO", False)
 
         ' ReadToEnd blocks until steamcmd closes its output, so the caller waits for the whole
         ' run.
-        My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\" & appid & ".data", compiler_dev.StandardOutput.ReadToEnd().ToString(), False)
+        My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\" & appid & ".data", steamcmdProcess.StandardOutput.ReadToEnd().ToString(), False)
 
         ' Appends to logFile rather than overwriting it.
-        compiler_dev.WaitForExit()
-        My.Computer.FileSystem.WriteAllText(logFile, "ExitTime: " & compiler_dev.ExitTime.ToString() & vbCrLf, True)
-        compiler_dev.Close()
+        steamcmdProcess.WaitForExit()
+        My.Computer.FileSystem.WriteAllText(logFile, "ExitTime: " & steamcmdProcess.ExitTime.ToString() & vbCrLf, True)
+        steamcmdProcess.Close()
 
         ' Progress and status are set to done without checking steamcmd's exit code.
         main.ProgressBar1.Value = 100

@@ -78,7 +78,7 @@ Public Class update_game
         CB_playSound.Checked = CBool(application.readParameter("GameUpdater", "playSound", "False"))
         l_step.Text = "Preparing"
         SetText("Prepare update")
-        steamcmd.compiler_dev = _process
+        steamcmd.steamcmdProcess = _process
         _process.StartInfo.FileName = "steamcmd.exe"
         _process.StartInfo.WorkingDirectory = configuration.currentPath
         SetText("Steam->username:='" & main.v_steam_login & "'")
@@ -484,11 +484,11 @@ Public Class update_game
             ' Events are switched off before closing the process, so the cancel path does not run
             ' endUpdate and the post-update steps.
             requestExit = True
-            steamcmd.compiler_dev.EnableRaisingEvents = False
+            steamcmd.steamcmdProcess.EnableRaisingEvents = False
             If MsgBox("Do you want to cancel this operation? Please note this will interupt the download but the system will be able to resume on next launch", MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
                 Try
-                    steamcmd.compiler_dev.Close()
-                    steamcmd.compiler_dev.Dispose()
+                    steamcmd.steamcmdProcess.Close()
+                    steamcmd.steamcmdProcess.Dispose()
 
                     If diag.system.killProcessProcessesByName("steamcmd") Then
                         logger.Info("Additional process has been killed")
