@@ -39,7 +39,7 @@ Public Class update_game
     ''' <remarks></remarks>
     Private stepSteam As Integer = 0
 
-    Private Sub _layout(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub update_game_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         design.PrepareWindow(Me)
         logger.Debug("Begin of MyBase.Load")
         logger = log4net.LogManager.GetLogger("default")
@@ -74,7 +74,7 @@ Public Class update_game
     ''' <summary>
     ''' Runs on Shown rather than Load, so steamcmd starts only after the window is on screen.
     ''' </summary>
-    Private Sub update_game_Load(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub update_game_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         CB_playSound.Checked = CBool(application.readParameter("GameUpdater", "playSound", "False"))
         l_step.Text = "Preparing"
         SetText("Prepare update")
