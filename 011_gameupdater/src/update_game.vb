@@ -517,10 +517,7 @@ Public Class update_game
 
     End Sub
 
-    ''' <summary>
-    ''' Despite the name, this handles a single click and the form's Leave event.
-    ''' </summary>
-    Private Sub notificationIcon_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles notificationIcon.MouseClick, Me.Leave
+    Private Sub notificationIcon_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles notificationIcon.MouseClick, Me.Leave
         Me.Show()
         notificationIcon.Visible = False
     End Sub
