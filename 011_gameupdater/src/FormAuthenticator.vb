@@ -1,7 +1,7 @@
 Imports Microsoft.OneCode.Utilities
 Public Class FormAuthenticator
 
-    Private Sub FormAuthentificator_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormAuthenticator_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Focus()
     End Sub
 
