@@ -109,12 +109,12 @@ Public Class update_game
         End If
         SetText("Steam->game->validate:='" & application.readParameter("GameUpdater", "validate", "True") & "'")
         l_step.Text = "Starting"
-        Dim authentifier As String = ""
+        Dim guardParam As String = ""
         If main.v_steam_guard.Length > 3 Then
-            authentifier = " +set_steam_guard_code " & main.v_steam_guard & " "
+            guardParam = " +set_steam_guard_code " & main.v_steam_guard & " "
         End If
         Dim params As String = ""
-        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """" & authentifier & " +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
+        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """" & guardParam & " +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
         If setting_Branch = main.Branch.Development Then
             params &= "-beta development "
         ElseIf setting_Branch = main.Branch.Legacy Then
