@@ -337,9 +337,9 @@ Public Class update_game
             ' Non-digits are stripped and the values divided by 1024 twice. For example,
             ' 1048576000 / 2097152000 shows as 1,000 MB / 2,000 MB. There is no catch here, so a
             ' line without that shape throws.
-            Dim _ofAvg As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(0), "[^\d]", "") / 1024) / 1024)
-            Dim _ofTotal As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(1), "[^\d]", "") / 1024) / 1024)
-            l_download.Text = String.Format("{0} MB / {1} MB", FormatNumber(_ofAvg, 0, TriState.True, TriState.True), FormatNumber(_ofTotal, 0, TriState.True, TriState.True))
+            Dim doneMb As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(0), "[^\d]", "") / 1024) / 1024)
+            Dim totalMb As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(1), "[^\d]", "") / 1024) / 1024)
+            l_download.Text = String.Format("{0} MB / {1} MB", FormatNumber(doneMb, 0, TriState.True, TriState.True), FormatNumber(totalMb, 0, TriState.True, TriState.True))
             'end of event
         End If
     End Sub
