@@ -26,14 +26,14 @@ Public Class BI_steamCMD
 
     End Sub
 
-    Public Shared Sub mergeManifest(intallationPath As String)
+    Public Shared Sub mergeManifest(installationPath As String)
         Try
             ' Searches every subdirectory, and every match is copied to the same target path.
-            Dim dirs() As String = System.IO.Directory.GetFiles(intallationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
+            Dim dirs() As String = System.IO.Directory.GetFiles(installationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
 
 
             For Each den As String In dirs
-                FileCopy(den, intallationPath + "\appManifest.acf")
+                FileCopy(den, installationPath + "\appManifest.acf")
             Next
         Catch ex As Exception
             ' Any failure, such as a missing folder, shows a message instead of throwing.
