@@ -29,11 +29,11 @@ Public Class BI_steamCMD
     Public Shared Sub mergeManifest(installationPath As String)
         Try
             ' Searches every subdirectory, and every match is copied to the same target path.
-            Dim dirs() As String = System.IO.Directory.GetFiles(installationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
+            Dim manifests() As String = System.IO.Directory.GetFiles(installationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
 
 
-            For Each den As String In dirs
-                FileCopy(den, installationPath + "\appManifest.acf")
+            For Each manifest As String In manifests
+                FileCopy(manifest, installationPath + "\appManifest.acf")
             Next
         Catch ex As Exception
             ' Any failure, such as a missing folder, shows a message instead of throwing.
