@@ -76,11 +76,11 @@ Public Class BI_steamCMD
         ''' giving 45. With no colon it returns 0, and non-numeric text makes CInt throw.
         ''' </summary>
         Public Shared Function progress_steamLogEntryToInteger(ByVal entry As String) As Integer
-            Dim SplitedString() As String = Split(entry, ":")
+            Dim parts() As String = Split(entry, ":")
             Dim value As String
-            If SplitedString.Length > 1 Then
-                SplitedString = Split(SplitedString(1), "(")
-                value = SplitedString(0).trim
+            If parts.Length > 1 Then
+                parts = Split(parts(1), "(")
+                value = parts(0).trim
                 Return CInt(value)
             Else
                 Return 0
