@@ -27,7 +27,7 @@ Namespace My
             ' The Select is lazy, so AllocConsole runs only because this loop enumerates it, once
             ' per argument starting with "-debug" in any case. A later call fails once the process
             ' already has a console, and the Boolean result is ignored.
-            For Each argument As Boolean In My.Application.CommandLineArgs.Where(Function(arg) arg.ToLower.StartsWith("-debug")).Select(Function(arg) OpenConsole())
+            For Each consoleOpened As Boolean In My.Application.CommandLineArgs.Where(Function(arg) arg.ToLower.StartsWith("-debug")).Select(Function(arg) OpenConsole())
                 init.vars.debug = True
                 logger.Debug("Switched to debug mode")
             Next
