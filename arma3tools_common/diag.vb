@@ -19,7 +19,7 @@ Public Class diag
         ''' <summary>
         ''' Ends every process of that program; returns whether there was one.
         ''' </summary>
-        Public Shared Function killProcessProcessesByName(name As String) As Boolean
+        Public Shared Function killProcessesByName(name As String) As Boolean
             Dim found As Process() = processesOf(name)
             For Each p As Process In found
                 Try

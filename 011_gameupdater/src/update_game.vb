@@ -490,7 +490,7 @@ Public Class update_game
                     steamcmd.steamcmdProcess.Close()
                     steamcmd.steamcmdProcess.Dispose()
 
-                    If diag.system.killProcessProcessesByName("steamcmd") Then
+                    If diag.system.killProcessesByName("steamcmd") Then
                         logger.Info("Additional process has been killed")
                     Else
                         logger.Info("No additional process to kill")
@@ -551,7 +551,7 @@ Public Class update_game
                 installArma3GU()
             End If
 
-            diag.system.killProcessProcessesByName("steamcmd")
+            diag.system.killProcessesByName("steamcmd")
             steamcmd.jobDone = True
             If CB_playSound.Checked Then
                 'SEE http://msdn.microsoft.com/en-us/library/ms144006.aspx

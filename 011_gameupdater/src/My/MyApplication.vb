@@ -80,7 +80,7 @@ Namespace My
             ' waits for the user.
             If arma3tools_common.diag.system.steamcmd_isRunning() = True Then
                 logger.Warn("Aborting Steam operations...")
-                arma3tools_common.diag.system.killProcessProcessesByName("steamcmd")
+                arma3tools_common.diag.system.killProcessesByName("steamcmd")
             End If
             MsgBox("An unhandled exception has been throwed." & vbCrLf & e.Exception.Message, MsgBoxStyle.OkOnly, "Game Updater: Unhandled exception")
             ' This ends the application once the message is closed.
