@@ -94,7 +94,7 @@ Public Class Main
 
         ' Update values after install path search
         SetBuldozerPath()
-        ' Setting the text raises outputCmd_TextChanged, which reruns SetBuldozerPath and unticks
+        ' Setting the text raises BuldozerPath_TextChanged, which reruns SetBuldozerPath and unticks
         ' UseGamePath.
         BuldozerPath.Text = _installPath
 
@@ -381,7 +381,7 @@ Public Class Main
         End If
     End Sub
 
-    Private Sub outputCmd_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuldozerPath.TextChanged
+    Private Sub BuldozerPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuldozerPath.TextChanged
         SetBuldozerPath()
         ' Unticking raises UseGamePath_CheckedChanged only when the box was ticked, so the typed
         ' text is copied into _installPath here as well.
