@@ -30,8 +30,8 @@ Public Class init
 
         ' The day is not zero-padded and the hour is 12-hour with no AM/PM, so 14:05 on the 5th
         ' logs as day 5 at 2:05.
-        logger.Info("Exe timestamp: " & Format(My.Computer.FileSystem.GetFileInfo(fullPath).LastWriteTime, "yyyy/MM/d h:mm:ss").ToString())
-        logger.Info("Current time:  " & Format(Now, "yyyy/MM/d h:mm:ss").ToString())
+        logger.Info("Exe timestamp: " & Format(My.Computer.FileSystem.GetFileInfo(fullPath).LastWriteTime, "yyyy/MM/d h:mm:ss"))
+        logger.Info("Current time:  " & Format(Now, "yyyy/MM/d h:mm:ss"))
         logger.Info("")
 
         logger.Info("Type: " & "Public")
@@ -43,7 +43,7 @@ Public Class init
 
         logger.Info("== Application info ==")
         logger.Info("ProductName: " & vbCrLf & vbTab & My.Application.Info.ProductName.ToString())
-        logger.Info("AssemblyName: " & vbCrLf & vbTab & My.Application.Info.AssemblyName.ToString())
+        logger.Info("AssemblyName: " & vbCrLf & vbTab & My.Application.Info.AssemblyName)
         logger.Info("Version: " & vbCrLf & vbTab & My.Application.Info.Version.ToString())
         logger.Info("LoadedAssemblies: " & vbCrLf & loadedAssemblies)
 
@@ -108,7 +108,7 @@ Public Class init
             If Not debug Then
                 configuration.logFile = INSTALLDIR & "\Logs\" & My.Application.Info.AssemblyName & configuration.logExtension
             Else
-                configuration.logFile = INSTALLDIR & "\Logs\" & My.Application.Info.AssemblyName & "_" & Format(Now(), "yyyyMMd_hmmss").ToString() & "-00" & configuration.logExtension
+                configuration.logFile = INSTALLDIR & "\Logs\" & My.Application.Info.AssemblyName & "_" & Format(Now(), "yyyyMMd_hmmss") & "-00" & configuration.logExtension
             End If
 
             configuration.settingsIni = INSTALLDIR & "\settings.ini"

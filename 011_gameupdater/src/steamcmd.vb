@@ -49,7 +49,7 @@ Public Class steamcmd
 
         ' ReadToEnd blocks until steamcmd closes its output, so the caller waits for the whole
         ' run.
-        My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\" & appid & ".data", steamcmdProcess.StandardOutput.ReadToEnd().ToString(), False)
+        My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\" & appid & ".data", steamcmdProcess.StandardOutput.ReadToEnd(), False)
 
         ' Appends to logFile rather than overwriting it.
         steamcmdProcess.WaitForExit()

@@ -60,7 +60,7 @@ Public Class update_game
         logger.Debug("a3t_fncAssInfo.GetFileVersionInfoAsString(gameupdater.init.vars.v_d_path + ""\arma3.exe"")")
         l_d_ver.Text = AssemblyInfo.GetFileVersionInfoAsString(vars.v_d_path & "\arma3.exe")
         logger.Debug("a3t_fnc.formatDate(a3t_fncAssInfo.GetDateOfUpdate(gameupdater.init.vars.v_d_path + ""\arma3.exe"")).ToString()")
-        l_d_date.Text = formatDate(AssemblyInfo.GetDateOfUpdate(vars.v_d_path + "\arma3.exe")).ToString
+        l_d_date.Text = formatDate(AssemblyInfo.GetDateOfUpdate(vars.v_d_path + "\arma3.exe"))
         l_download.Text = "0 MB"
         logger.Info("directory: " & l_d_dir.Text)
         logger.Info("size: " & l_d_dirSize.Text)
