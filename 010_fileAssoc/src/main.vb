@@ -57,10 +57,10 @@ Module main
         Console.WriteLine("")
 
         'Output time compilation and time on system (useful to know if there is updated version
-        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(dbgApp).LastWriteTime, "yyyy/MM/d h:mm:ss").ToString)
+        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(dbgApp).LastWriteTime, "yyyy/MM/d h:mm:ss"))
         ' "h" is a 12-hour clock with no AM/PM marker, and "/" prints the current culture's date
         ' separator.
-        Console.WriteLine("Current time:  " + Format(Now, "yyyy/MM/d h:mm:ss").ToString)
+        Console.WriteLine("Current time:  " + Format(Now, "yyyy/MM/d h:mm:ss"))
         Console.WriteLine("")
         Console.WriteLine("=====================================================================")
         didWork = ""
