@@ -5,7 +5,7 @@ Imports arma3tools_common
 
 Module main
     ' Application informations
-    Private Const ConTtitle  As String = "File Assoc."
+    Private Const ConTitle   As String = "File Assoc."
     Private Const ConBgColor As ConsoleColor = ConsoleColor.White
     Private Const ConFgColor As ConsoleColor = ConsoleColor.Blue
 
@@ -131,7 +131,7 @@ Module main
 
     Public Sub ConsoleLayout()
         'Customize Console
-        Console.Title = ConTtitle
+        Console.Title = ConTitle
         Console.BackgroundColor = ConBgColor
         Console.ForegroundColor = ConFgColor
         Console.Clear()
