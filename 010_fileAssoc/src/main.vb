@@ -50,14 +50,14 @@ Module main
         ' Assumes the file name matches the assembly name. If the executable was renamed,
         ' GetFileInfo points at no file and the timestamp shows the 1601 default FileInfo reports
         ' for missing files.
-        Dim dbgApp As String = My.Application.Info.DirectoryPath + "\" + My.Application.Info.AssemblyName + ".exe"
+        Dim exePath As String = My.Application.Info.DirectoryPath + "\" + My.Application.Info.AssemblyName + ".exe"
 
         Console.WriteLine("=====================================================================")
-        Console.WriteLine("== " + dbgApp)
+        Console.WriteLine("== " + exePath)
         Console.WriteLine("")
 
         'Output time compilation and time on system (useful to know if there is updated version
-        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(dbgApp).LastWriteTime, "yyyy/MM/d h:mm:ss"))
+        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(exePath).LastWriteTime, "yyyy/MM/d h:mm:ss"))
         ' "h" is a 12-hour clock with no AM/PM marker, and "/" prints the current culture's date
         ' separator.
         Console.WriteLine("Current time:  " + Format(Now, "yyyy/MM/d h:mm:ss"))
