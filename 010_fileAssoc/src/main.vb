@@ -71,15 +71,15 @@ Module main
 
         ' Get Poseidon path
         If IO.File.Exists(configuration.currentPath + "\settings.ini") Then
-            Dim name As New System.Text.StringBuilder(512)
+            Dim poseidonPath As New System.Text.StringBuilder(512)
 
-            NativeMethods.GetPrivateProfileStringA("thirdparty", "poseidonPath", "", name, CType(name.MaxCapacity, UInteger), configuration.currentPath + "\settings.ini")
+            NativeMethods.GetPrivateProfileStringA("thirdparty", "poseidonPath", "", poseidonPath, CType(poseidonPath.MaxCapacity, UInteger), configuration.currentPath + "\settings.ini")
             ' The ini value is a directory and the executable name is appended. The override
             ' applies only if the resulting file exists; otherwise the relative default stays.
-            name.AppendFormat("\Poseidon.exe")
+            poseidonPath.AppendFormat("\Poseidon.exe")
 
-            If IO.File.Exists(name.ToString) Then
-                AppScript = name.ToString
+            If IO.File.Exists(poseidonPath.ToString) Then
+                AppScript = poseidonPath.ToString
                 AppConfig = AppScript
             End If
         End If
