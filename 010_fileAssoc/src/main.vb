@@ -438,11 +438,11 @@ Module main
             End If
         End If
 
-        Dim AoHKey As RegistryKey = My.Computer.Registry.ClassesRoot
+        Dim classesRoot As RegistryKey = My.Computer.Registry.ClassesRoot
         Dim tmpAoHKey As RegistryKey
         Dim fullTree As String
 
-        tmpAoHKey = AoHKey.CreateSubKey(fileType)
+        tmpAoHKey = classesRoot.CreateSubKey(fileType)
 
         fullTree = String.Format("shell\open")
         For Each sKey In fullTree.Split(CChar("\"))
@@ -464,7 +464,7 @@ Module main
             Console.WriteLine(ex.Message)
         End Try
 
-        With AoHKey
+        With classesRoot
             Using fileTypeKey As RegistryKey = .OpenSubKey(fileType, True)
                 If fileTypeKey IsNot Nothing Then
                     ' AlwaysShowExt makes Explorer display the extension for files of this type
