@@ -3,7 +3,7 @@ Imports System.Threading.Thread
 Imports System.Net.Sockets
 
 Public Class Main
-    Private Const Application As String = "WAVToLIP.exe"
+    Private Const ConverterExe As String = "WAVToLIP.exe"
     Private Const wikiLink As String = "https://community.bistudio.com/wiki/Wave2Lip"
     ''' <summary>
     ''' Captured when the form is built, this is the working directory, which can differ from the
@@ -11,7 +11,7 @@ Public Class Main
     ''' </summary>
     Private currentPath = IO.Directory.GetCurrentDirectory
     Private ApplicationPath = currentPath
-    Private ApplicationExePath = ApplicationPath + "\" + Application
+    Private ApplicationExePath = ApplicationPath + "\" + ConverterExe
 
     Private Result As MsgBoxResult
     Private fileName As String
