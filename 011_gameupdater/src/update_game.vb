@@ -530,7 +530,7 @@ Public Class update_game
         If _process.HasExited AndAlso Not outputEnded Then
             Return
         End If
-        If Not hasEnded Then 'Check bug 200349
+        If Not hasEnded Then
             Try
                 ' ExitCode throws while the process is still running, as on the "Success" path,
                 ' and -1 is logged then.
