@@ -32,7 +32,7 @@ namespace arma3_utils
 
             List<string> result = new List<string>();
             // basic check if install dir is available
-            if (!system.bIsArma3IntallDir(pathToArma3))
+            if (!system.bIsArma3InstallDir(pathToArma3))
             {
                 result.Add("Error:");
                 result.Add("Given directory does not contain a valid install of Arma 3");
@@ -61,11 +61,11 @@ namespace arma3_utils
                             // add it to the stringlist we gonna return
                             result.Add(file);
                             // generate hash sum of the file
-                            string checkSum = get(file, returnType);
+                            string hash = get(file, returnType);
                             // add hash sum too the result
-                            result.Add(checkSum);
+                            result.Add(hash);
                             // show us the results brother!
-                            Console.Write("Result: {0}", checkSum);
+                            Console.Write("Result: {0}", hash);
                             // and go home
                             Console.WriteLine();
                         }

@@ -5,7 +5,7 @@ Imports arma3tools_common
 
 Module main
     ' Application informations
-    Private Const ConTtitle  As String = "File Assoc."
+    Private Const ConTitle   As String = "File Assoc."
     Private Const ConBgColor As ConsoleColor = ConsoleColor.White
     Private Const ConFgColor As ConsoleColor = ConsoleColor.Blue
 
@@ -50,17 +50,17 @@ Module main
         ' Assumes the file name matches the assembly name. If the executable was renamed,
         ' GetFileInfo points at no file and the timestamp shows the 1601 default FileInfo reports
         ' for missing files.
-        Dim dbgApp As String = My.Application.Info.DirectoryPath + "\" + My.Application.Info.AssemblyName + ".exe"
+        Dim exePath As String = My.Application.Info.DirectoryPath + "\" + My.Application.Info.AssemblyName + ".exe"
 
         Console.WriteLine("=====================================================================")
-        Console.WriteLine("== " + dbgApp)
+        Console.WriteLine("== " + exePath)
         Console.WriteLine("")
 
         'Output time compilation and time on system (useful to know if there is updated version
-        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(dbgApp).LastWriteTime, "yyyy/MM/d h:mm:ss").ToString)
+        Console.WriteLine("Exe timestamp: " + Format(My.Computer.FileSystem.GetFileInfo(exePath).LastWriteTime, "yyyy/MM/d h:mm:ss"))
         ' "h" is a 12-hour clock with no AM/PM marker, and "/" prints the current culture's date
         ' separator.
-        Console.WriteLine("Current time:  " + Format(Now, "yyyy/MM/d h:mm:ss").ToString)
+        Console.WriteLine("Current time:  " + Format(Now, "yyyy/MM/d h:mm:ss"))
         Console.WriteLine("")
         Console.WriteLine("=====================================================================")
         didWork = ""
@@ -71,15 +71,15 @@ Module main
 
         ' Get Poseidon path
         If IO.File.Exists(configuration.currentPath + "\settings.ini") Then
-            Dim name As New System.Text.StringBuilder(512)
+            Dim poseidonPath As New System.Text.StringBuilder(512)
 
-            NativeMethods.GetPrivateProfileStringA("thirdparty", "poseidonPath", "", name, CType(name.MaxCapacity, UInteger), configuration.currentPath + "\settings.ini")
+            NativeMethods.GetPrivateProfileStringA("thirdparty", "poseidonPath", "", poseidonPath, CType(poseidonPath.MaxCapacity, UInteger), configuration.currentPath + "\settings.ini")
             ' The ini value is a directory and the executable name is appended. The override
             ' applies only if the resulting file exists; otherwise the relative default stays.
-            name.AppendFormat("\Poseidon.exe")
+            poseidonPath.AppendFormat("\Poseidon.exe")
 
-            If IO.File.Exists(name.ToString) Then
-                AppScript = name.ToString
+            If IO.File.Exists(poseidonPath.ToString) Then
+                AppScript = poseidonPath.ToString
                 AppConfig = AppScript
             End If
         End If
@@ -131,7 +131,7 @@ Module main
 
     Public Sub ConsoleLayout()
         'Customize Console
-        Console.Title = ConTtitle
+        Console.Title = ConTitle
         Console.BackgroundColor = ConBgColor
         Console.ForegroundColor = ConFgColor
         Console.Clear()
@@ -438,11 +438,11 @@ Module main
             End If
         End If
 
-        Dim AoHKey As RegistryKey = My.Computer.Registry.ClassesRoot
+        Dim classesRoot As RegistryKey = My.Computer.Registry.ClassesRoot
         Dim tmpAoHKey As RegistryKey
         Dim fullTree As String
 
-        tmpAoHKey = AoHKey.CreateSubKey(fileType)
+        tmpAoHKey = classesRoot.CreateSubKey(fileType)
 
         fullTree = String.Format("shell\open")
         For Each sKey In fullTree.Split(CChar("\"))
@@ -464,7 +464,7 @@ Module main
             Console.WriteLine(ex.Message)
         End Try
 
-        With AoHKey
+        With classesRoot
             Using fileTypeKey As RegistryKey = .OpenSubKey(fileType, True)
                 If fileTypeKey IsNot Nothing Then
                     ' AlwaysShowExt makes Explorer display the extension for files of this type

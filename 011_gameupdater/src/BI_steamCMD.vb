@@ -26,14 +26,14 @@ Public Class BI_steamCMD
 
     End Sub
 
-    Public Shared Sub mergeManifest(intallationPath As String)
+    Public Shared Sub mergeManifest(installationPath As String)
         Try
             ' Searches every subdirectory, and every match is copied to the same target path.
-            Dim dirs() As String = System.IO.Directory.GetFiles(intallationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
+            Dim manifests() As String = System.IO.Directory.GetFiles(installationPath, "appmanifest_107410.acf", IO.SearchOption.AllDirectories)
 
 
-            For Each den As String In dirs
-                FileCopy(den, intallationPath + "\appManifest.acf")
+            For Each manifest As String In manifests
+                FileCopy(manifest, installationPath + "\appManifest.acf")
             Next
         Catch ex As Exception
             ' Any failure, such as a missing folder, shows a message instead of throwing.
@@ -76,11 +76,11 @@ Public Class BI_steamCMD
         ''' giving 45. With no colon it returns 0, and non-numeric text makes CInt throw.
         ''' </summary>
         Public Shared Function progress_steamLogEntryToInteger(ByVal entry As String) As Integer
-            Dim SplitedString() As String = Split(entry, ":")
+            Dim parts() As String = Split(entry, ":")
             Dim value As String
-            If SplitedString.Length > 1 Then
-                SplitedString = Split(SplitedString(1), "(")
-                value = SplitedString(0).trim
+            If parts.Length > 1 Then
+                parts = Split(parts(1), "(")
+                value = parts(0).trim
                 Return CInt(value)
             Else
                 Return 0

@@ -39,7 +39,7 @@ Public Class update_game
     ''' <remarks></remarks>
     Private stepSteam As Integer = 0
 
-    Private Sub _layout(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub update_game_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         design.PrepareWindow(Me)
         logger.Debug("Begin of MyBase.Load")
         logger = log4net.LogManager.GetLogger("default")
@@ -60,7 +60,7 @@ Public Class update_game
         logger.Debug("a3t_fncAssInfo.GetFileVersionInfoAsString(gameupdater.init.vars.v_d_path + ""\arma3.exe"")")
         l_d_ver.Text = AssemblyInfo.GetFileVersionInfoAsString(vars.v_d_path & "\arma3.exe")
         logger.Debug("a3t_fnc.formatDate(a3t_fncAssInfo.GetDateOfUpdate(gameupdater.init.vars.v_d_path + ""\arma3.exe"")).ToString()")
-        l_d_date.Text = formatDate(AssemblyInfo.GetDateOfUpdate(vars.v_d_path + "\arma3.exe")).ToString
+        l_d_date.Text = formatDate(AssemblyInfo.GetDateOfUpdate(vars.v_d_path + "\arma3.exe"))
         l_download.Text = "0 MB"
         logger.Info("directory: " & l_d_dir.Text)
         logger.Info("size: " & l_d_dirSize.Text)
@@ -74,11 +74,11 @@ Public Class update_game
     ''' <summary>
     ''' Runs on Shown rather than Load, so steamcmd starts only after the window is on screen.
     ''' </summary>
-    Private Sub update_game_Load(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub update_game_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         CB_playSound.Checked = CBool(application.readParameter("GameUpdater", "playSound", "False"))
         l_step.Text = "Preparing"
         SetText("Prepare update")
-        steamcmd.compiler_dev = _process
+        steamcmd.steamcmdProcess = _process
         _process.StartInfo.FileName = "steamcmd.exe"
         _process.StartInfo.WorkingDirectory = configuration.currentPath
         SetText("Steam->username:='" & main.v_steam_login & "'")
@@ -109,12 +109,12 @@ Public Class update_game
         End If
         SetText("Steam->game->validate:='" & application.readParameter("GameUpdater", "validate", "True") & "'")
         l_step.Text = "Starting"
-        Dim authentifier As String = ""
+        Dim guardParam As String = ""
         If main.v_steam_guard.Length > 3 Then
-            authentifier = " +set_steam_guard_code " & main.v_steam_guard & " "
+            guardParam = " +set_steam_guard_code " & main.v_steam_guard & " "
         End If
         Dim params As String = ""
-        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """" & authentifier & " +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
+        params = "+login """ & main.v_steam_login & """ """ & main.v_steam_passw & """" & guardParam & " +force_install_dir """ & main.tb_d_dir.Text & """ +app_update " & main.l_d_appid.Text & " "
         If setting_Branch = main.Branch.Development Then
             params &= "-beta development "
         ElseIf setting_Branch = main.Branch.Legacy Then
@@ -337,9 +337,9 @@ Public Class update_game
             ' Non-digits are stripped and the values divided by 1024 twice. For example,
             ' 1048576000 / 2097152000 shows as 1,000 MB / 2,000 MB. There is no catch here, so a
             ' line without that shape throws.
-            Dim _ofAvg As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(0), "[^\d]", "") / 1024) / 1024)
-            Dim _ofTotal As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(1), "[^\d]", "") / 1024) / 1024)
-            l_download.Text = String.Format("{0} MB / {1} MB", FormatNumber(_ofAvg, 0, TriState.True, TriState.True), FormatNumber(_ofTotal, 0, TriState.True, TriState.True))
+            Dim doneMb As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(0), "[^\d]", "") / 1024) / 1024)
+            Dim totalMb As Integer = CInt((Regex.Replace(value.Split(":"c)(1).Split("("c)(1).Split("."c)(0).Split("/"c)(1), "[^\d]", "") / 1024) / 1024)
+            l_download.Text = String.Format("{0} MB / {1} MB", FormatNumber(doneMb, 0, TriState.True, TriState.True), FormatNumber(totalMb, 0, TriState.True, TriState.True))
             'end of event
         End If
     End Sub
@@ -484,13 +484,13 @@ Public Class update_game
             ' Events are switched off before closing the process, so the cancel path does not run
             ' endUpdate and the post-update steps.
             requestExit = True
-            steamcmd.compiler_dev.EnableRaisingEvents = False
+            steamcmd.steamcmdProcess.EnableRaisingEvents = False
             If MsgBox("Do you want to cancel this operation? Please note this will interupt the download but the system will be able to resume on next launch", MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
                 Try
-                    steamcmd.compiler_dev.Close()
-                    steamcmd.compiler_dev.Dispose()
+                    steamcmd.steamcmdProcess.Close()
+                    steamcmd.steamcmdProcess.Dispose()
 
-                    If diag.system.killProcessProcessesByName("steamcmd") Then
+                    If diag.system.killProcessesByName("steamcmd") Then
                         logger.Info("Additional process has been killed")
                     Else
                         logger.Info("No additional process to kill")
@@ -517,10 +517,7 @@ Public Class update_game
 
     End Sub
 
-    ''' <summary>
-    ''' Despite the name, this handles a single click and the form's Leave event.
-    ''' </summary>
-    Private Sub notificationIcon_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles notificationIcon.MouseClick, Me.Leave
+    Private Sub notificationIcon_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles notificationIcon.MouseClick, Me.Leave
         Me.Show()
         notificationIcon.Visible = False
     End Sub
@@ -533,7 +530,7 @@ Public Class update_game
         If _process.HasExited AndAlso Not outputEnded Then
             Return
         End If
-        If Not hasEnded Then 'Check bug 200349
+        If Not hasEnded Then
             Try
                 ' ExitCode throws while the process is still running, as on the "Success" path,
                 ' and -1 is logged then.
@@ -554,7 +551,7 @@ Public Class update_game
                 installArma3GU()
             End If
 
-            diag.system.killProcessProcessesByName("steamcmd")
+            diag.system.killProcessesByName("steamcmd")
             steamcmd.jobDone = True
             If CB_playSound.Checked Then
                 'SEE http://msdn.microsoft.com/en-us/library/ms144006.aspx

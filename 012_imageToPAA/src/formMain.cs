@@ -434,7 +434,7 @@ namespace imageToPAA
                 // The naming rule can only uncheck, so it runs after the filter has decided.
                 if (optCheckName.Checked)
                 {
-                    checkForNamimgConv(fileTable.Items[i]);
+                    checkForNamingConv(fileTable.Items[i]);
                 }
             }
         }
@@ -442,7 +442,7 @@ namespace imageToPAA
         /// <summary>
         /// Filter out item in the list?
         /// </summary>
-        internal void checkForNamimgConv(ListViewItem item)
+        internal void checkForNamingConv(ListViewItem item)
         {
             // An item stays as it is when its lowercased name ends with one of
             // config.NamingConvSuffixes; otherwise it is unchecked and grayed. Nothing is
@@ -482,7 +482,7 @@ namespace imageToPAA
                     "Do you want Steam to verify the integrity of {2}?", Environment.NewLine, Application.ProductName, "DayZ Tools"), @"Cannot start", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
                 if (dialogResult == DialogResult.Yes)
                 {
-                    Process.Start(string.Format("steam://validate/{0}", 233800));
+                    Process.Start(string.Format("steam://validate/{0}", config.ToolsAppId));
                 }
                 // Application.Exit does not end this method, so the settings below are still
                 // loaded before the form closes.
@@ -491,15 +491,15 @@ namespace imageToPAA
 
             // Settings are stored as the text of bool.ToString ("True"/"False"). Each default here
             // matches what the handlers would write.
-            optSubDirs.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optSubDirs", "False")));
-            optDest.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optDest", "False")));
+            optSubDirs.Checked = Common.StringToBool(param.Get("optSubDirs", "False"));
+            optDest.Checked = Common.StringToBool(param.Get("optDest", "False"));
             optDestDir.Text = param.Get("optDestDir", "");
             // The default True matches the value set in the constructor.
-            optOverride.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optOverride", "True")));
-            optCheckName.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optCheckName", "False")));
-            optJPG.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optJPG", "False")));
-            optPNG.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optPNG", "False")));
-            optTGA.Checked = Convert.ToBoolean(Common.StringToBool(param.Get("optTGA", "False")));
+            optOverride.Checked = Common.StringToBool(param.Get("optOverride", "True"));
+            optCheckName.Checked = Common.StringToBool(param.Get("optCheckName", "False"));
+            optJPG.Checked = Common.StringToBool(param.Get("optJPG", "False"));
+            optPNG.Checked = Common.StringToBool(param.Get("optPNG", "False"));
+            optTGA.Checked = Common.StringToBool(param.Get("optTGA", "False"));
 
             // Provide an instance of the IComparer interface to the ListView sorter
             fileTable.ListViewItemSorter = new ListViewColumnSorter();
@@ -587,7 +587,7 @@ namespace imageToPAA
             {
                 param.Set(optDest.Name, optDest.Checked.ToString());
             }
-            optDestDir.Enabled = (optDest.Checked == true) ? true : false;
+            optDestDir.Enabled = optDest.Checked;
         }
 
         private void optSubDirs_CheckedChanged(object sender, EventArgs e)
@@ -808,7 +808,7 @@ namespace imageToPAA
                             if (CurrentImage.HasValidDimensions())
                             {
                                 fileTable.Items[i].ForeColor = foregroundOK;
-                                AppendStatus(string.Format(" - Appears to be valid."));
+                                AppendStatus(" - Appears to be valid.");
                             }
                             else
                             {
@@ -869,11 +869,11 @@ namespace imageToPAA
             #endregion
 
             #region Ask user for validation
-            string q = string.Format((optDest.Checked) ? "Every processed textures will be placed in to the given destination directory.{0}Do you want to proceed" : "Textures will be placed in the same directory as their source.{0}Do you want to proceed", Environment.NewLine);
+            string question = string.Format((optDest.Checked) ? "Every processed textures will be placed in to the given destination directory.{0}Do you want to proceed" : "Textures will be placed in the same directory as their source.{0}Do you want to proceed", Environment.NewLine);
 
             // The default button is the second one, No.
-            DialogResult dr = MessageBox.Show(q, @"Process the selection files?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
-            if (dr == DialogResult.No)
+            DialogResult answer = MessageBox.Show(question, @"Process the selection files?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly);
+            if (answer == DialogResult.No)
             {
                 ApplicationState = appState.unchanged;
                 fileTable.Cursor = Cursors.Default;
@@ -1150,19 +1150,19 @@ namespace imageToPAA
         /// </summary>
         private void fileTableContextMenu_Opening(object sender, CancelEventArgs e)
         {
-            bool atleastOne = false;
+            bool hasFocusedItem = false;
 
             for (int i = 0; i < fileTable.Items.Count; i++)
             {
                 if (fileTable.Items[i].Focused)
                 {
                     fileTableSelectedItem = i;
-                    atleastOne = true;
+                    hasFocusedItem = true;
                     break;
                 }
             }
 
-            if (!atleastOne)
+            if (!hasFocusedItem)
             {
                 fileTableContextMenu.Items[0].Enabled = false;
                 fileTableContextMenu.Items[1].Visible = false;

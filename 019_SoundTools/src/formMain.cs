@@ -102,10 +102,10 @@ namespace SoundTools
         /// </summary>
         private void browse_Click(object sender, EventArgs e)
         {
-            FolderBrowserDialog ofd = new FolderBrowserDialog();
-            if (ofd.ShowDialog() == DialogResult.OK)
+            FolderBrowserDialog folderDialog = new FolderBrowserDialog();
+            if (folderDialog.ShowDialog() == DialogResult.OK)
             {
-                optDestDir.Text = ofd.SelectedPath;
+                optDestDir.Text = folderDialog.SelectedPath;
                 optDest.Checked = true;
             }
         }
@@ -116,17 +116,17 @@ namespace SoundTools
         /// </summary>
         private void browseSource_Click(object sender, EventArgs e)
         {
-            FolderBrowserDialog ofd = new FolderBrowserDialog();
-            ofd.SelectedPath = param.Get("srcDir", "");
-            if (ofd.ShowDialog() == DialogResult.OK)
+            FolderBrowserDialog folderDialog = new FolderBrowserDialog();
+            folderDialog.SelectedPath = param.Get("srcDir", "");
+            if (folderDialog.ShowDialog() == DialogResult.OK)
             {
-                if (fileSys.isDirectory(ofd.SelectedPath))
+                if (fileSys.isDirectory(folderDialog.SelectedPath))
                 {
                     param.Set("optDestDir", optDestDir.Text);
-                    ScanFolder(ofd.SelectedPath);
+                    ScanFolder(folderDialog.SelectedPath);
                 }
 
-                param.Set("srcDir", ofd.SelectedPath);
+                param.Set("srcDir", folderDialog.SelectedPath);
             }
 
         }
@@ -274,7 +274,7 @@ namespace SoundTools
         internal void displayStatus(string text, appState state)
         {
 
-            icoStatus.Image = (Image)getStateImage(state);
+            icoStatus.Image = getStateImage(state);
             textStatus.Text = text;
 
             if (config.AttachedConsole)
@@ -465,18 +465,18 @@ namespace SoundTools
 
         private void optSourceFormat_changed(object sender, EventArgs e) {
 
-            int sfIdx = 0;
+            int sourceFormatIndex = (int)sourceFormat.WAV;
             if (optWSS.Checked)
             {
                 config.toolname = "WAVToWSS.exe";
-                sfIdx = 1;
+                sourceFormatIndex = (int)sourceFormat.WSS;
             }
             else
             {
                 config.toolname = "WSSDecoder.exe";
             }
 
-            param.Set("optSourceFormat", sfIdx.ToString());
+            param.Set("optSourceFormat", sourceFormatIndex.ToString());
 
             cleanList_Click(new object(), EventArgs.Empty);
             updateOptions();
@@ -553,7 +553,7 @@ namespace SoundTools
 
             
             int mode = Common.StringToInt(param.Get("optSourceFormat", "0"));
-            if (mode == 0)
+            if (mode == (int)sourceFormat.WAV)
             {
                 optWAV.Checked = true;
                 config.toolname = "WAVToWSS.exe";
@@ -578,7 +578,7 @@ namespace SoundTools
                 stdoutBox.AppendText(text + Environment.NewLine);
             }
 
-            icoStatus.Image = (Image)getStateImage(state);
+            icoStatus.Image = getStateImage(state);
             textStatus.Text = text;
         }
 
@@ -739,7 +739,6 @@ namespace SoundTools
             disableUI();
 
             string StartInfoArguments;
-            Process processStdOut;
 
             Process processOrigin = new Process();
             processOrigin.StartInfo.FileName = Path.Combine(Program.WorkDirectory, optWAV.Checked ? "WAVToWSS.exe" :"WSSDecoder.exe");
@@ -751,8 +750,7 @@ namespace SoundTools
             processOrigin.StartInfo.CreateNoWindow = true;
             processOrigin.EnableRaisingEvents = true;
             Logger.Log.DebugFormat("{0}", processOrigin.StartInfo.FileName);
-            processStdOut = processOrigin;
-            processStdOut.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
+            processOrigin.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
 
             for (int i = 0; i < fileTable.Items.Count; i++)
             {
@@ -806,13 +804,12 @@ namespace SoundTools
                     }
                     StartInfoArguments += string.Format("\"{0}\"", parameter[1]);
 
-                    Process processCreate = new Process();
+                    Process process = new Process();
                     // ProcessStartInfo is a reference type, so every per-file process shares
                     // processOrigin's StartInfo object. Arguments is reassigned before each start
                     // for that reason.
-                    processCreate.StartInfo = processOrigin.StartInfo;
-                    processCreate.EnableRaisingEvents = true;
-                    Process process = processCreate;
+                    process.StartInfo = processOrigin.StartInfo;
+                    process.EnableRaisingEvents = true;
                     process.OutputDataReceived += new DataReceivedEventHandler(StdOutHandler);
                     process.ErrorDataReceived += new DataReceivedEventHandler(StdErrHandler);
 

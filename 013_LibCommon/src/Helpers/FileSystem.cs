@@ -42,8 +42,7 @@ namespace LibCommon.Helpers
             // For a file, its containing folder is opened instead.
             if (File.Exists(path))
             {
-                var file = System.IO.Path.GetDirectoryName(path);
-                path = file;
+                path = System.IO.Path.GetDirectoryName(path);
             }
 
             process.StartInfo.Arguments = $"\"{path}\"";
@@ -92,7 +91,7 @@ namespace LibCommon.Helpers
             {
                 Directory,
                 File,
-                Unknow
+                Unknown
             }
 
             private static PathType GetPathType(string path)
@@ -103,7 +102,7 @@ namespace LibCommon.Helpers
                 if (Directory.Exists(path))
                     return PathType.Directory;
 
-                return PathType.Unknow;
+                return PathType.Unknown;
             }
 
             public static bool IsDirectory(string path)
@@ -170,17 +169,17 @@ namespace LibCommon.Helpers
                 var files = dir.GetFiles();
                 foreach (var file in files)
                 {
-                    var temppath = Path.Combine(destDirName, file.Name);
+                    var destPath = Path.Combine(destDirName, file.Name);
                     // Existing files in the destination are overwritten.
-                    file.CopyTo(temppath, true);
+                    file.CopyTo(destPath, true);
                 }
 
                 if (copySubDirs)
                 {
                     foreach (var subdir in dirs)
                     {
-                        var temppath = Path.Combine(destDirName, subdir.Name);
-                        DirectoryCopy(subdir.FullName, temppath, true);
+                        var destPath = Path.Combine(destDirName, subdir.Name);
+                        DirectoryCopy(subdir.FullName, destPath, true);
                     }
                 }
             }
