@@ -70,9 +70,7 @@ namespace Launcher.Forms
             checkBoxGameDefault.CheckedChanged += TriggerRestart;
             textBoxGamePath.TextChanged += TriggerRestart;
 
-            // The startup command is built from the letter and path loaded above, e.g. "/y /Silent
-            // /nowarnings /mount P: " followed by the work folder path.
-            _startUpWorkdrive = new StartUpItem("DayZ Project Drive", $@"{Config.ToolsBinPath}Workdrive\workdrive.exe", string.Join(" ", new string[] { "/y", "/Silent", "/nowarnings", "/mount", $"{Config.WorkDriveLetter}:", Config.WorkDirPath.AddQuote() }));
+            _startUpWorkdrive = WorkdriveStartUpItem();
             checkBoxDriveSession.Checked = _startUpWorkdrive.IsStartUpItem;
 
             _startUpLauncher = new StartUpItem("DayZ Tools Launcher", $@"{Config.ToolsBinPath}Launcher\DayZToolsLauncher.exe", "");
@@ -121,11 +119,20 @@ namespace Launcher.Forms
             // A startup entry is removed only if one exists.
             if (checkBoxDriveSession.Checked)
             {
-                _startUpWorkdrive = new StartUpItem("DayZ Project Drive", $@"{Config.ToolsBinPath}Workdrive\workdrive.exe", string.Join(" ", new string[] { "/y", "/Silent", "/nowarnings", "/mount", $"{Config.WorkDriveLetter}:", Config.WorkDirPath.AddQuote() }));
+                _startUpWorkdrive = WorkdriveStartUpItem();
                 _startUpWorkdrive.Add();
             }
             else if (_startUpWorkdrive.IsStartUpItem)
                 _startUpWorkdrive.Remove();
+        }
+
+        /// <summary>
+        /// The startup command is built from the current letter and path, e.g. "/y /Silent
+        /// /nowarnings /mount P: " followed by the work folder path.
+        /// </summary>
+        private static StartUpItem WorkdriveStartUpItem()
+        {
+            return new StartUpItem("DayZ Project Drive", $@"{Config.ToolsBinPath}Workdrive\workdrive.exe", string.Join(" ", new string[] { "/y", "/Silent", "/nowarnings", "/mount", $"{Config.WorkDriveLetter}:", Config.WorkDirPath.AddQuote() }));
         }
 
         private void Settings_Shown(object sender, EventArgs e)
