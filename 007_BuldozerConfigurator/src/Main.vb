@@ -130,12 +130,10 @@ Public Class Main
         End If
 
         ' Object Builder
-        Dim obKey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' When the viewer value's key is absent, the target choice stays open and _obExists is
             ' set. Otherwise the choice is locked to the third entry.
-            obKey = My.Computer.Registry.CurrentUser.OpenSubKey(KeyPath & "\" & _settingName)
-            If obKey Is Nothing Then
+            If Not UserKeyExists(KeyPath & "\" & _settingName) Then
                 lb_applyTo.Enabled = True
                 _obExists = True
             Else
@@ -143,16 +141,13 @@ Public Class Main
                 lb_applyTo.SelectedIndex = 2
             End If
         Finally
-            If obKey IsNot Nothing Then obKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
         If _obExists = True Then Log.Info("Object Builder install found")
 
         ' Terrain Builder
-        Dim toolsKey As Microsoft.Win32.RegistryKey = Nothing
         Try
-            toolsKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools")
-            If toolsKey Is Nothing Then
+            If Not UserKeyExists("Software\bohemia interactive\arma 3 tools") Then
                 _optionsFile = _toolsPath & "\TerrainBuilder"
             Else
                 _optionsFile = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _toolsPath)
@@ -161,7 +156,6 @@ Public Class Main
                 _optionsFile += "\TerrainBuilder"
             End If
         Finally
-            If toolsKey IsNot Nothing Then toolsKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
 
@@ -271,6 +265,15 @@ Public Class Main
         Application.Exit()
     End Sub
 
+    ''' <summary>
+    ''' Whether the key exists under HKEY_CURRENT_USER. The key opened to check is closed again.
+    ''' </summary>
+    Private Shared Function UserKeyExists(ByVal keyPath As String) As Boolean
+        Using key As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey(keyPath)
+            Return key IsNot Nothing
+        End Using
+    End Function
+
     Private Sub SetOb()
         Log.Info("Applying settings to Object Builder...")
         If _obExists = False Then
@@ -278,17 +281,14 @@ Public Class Main
             Exit Sub
         End If
 
-        Dim toolsKey As Microsoft.Win32.RegistryKey = Nothing
         Try
-            toolsKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\bohemia interactive\arma 3 tools")
-            If toolsKey Is Nothing Then
+            If Not UserKeyExists("Software\bohemia interactive\arma 3 tools") Then
                 _dllPath = _toolsPath & "\ObjectBuilder"
             Else
                 _dllPath = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\bohemia interactive\arma 3 tools", "Path", _toolsPath)
                 _dllPath += "\ObjectBuilder"
             End If
         Finally
-            If toolsKey IsNot Nothing Then toolsKey.Close()
             My.Computer.Registry.CurrentUser.Close()
         End Try
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\bohemia interactive\Object Builder\CConfig", _settingName, _settingValue)
