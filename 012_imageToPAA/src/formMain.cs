@@ -950,7 +950,7 @@ namespace imageToPAA
                     // argument.
                     process.StartInfo.Arguments = string.Format("\"{0}\"", aFile);
                     Logger.Log.DebugFormat("{0}", aFile);
-                    DateTime previousResult = hasBeenSucceeded(source[1]) ? File.GetLastWriteTimeUtc(getResultFile(source[1])) : DateTime.MinValue;
+                    DateTime previousResult = File.GetLastWriteTimeUtc(getResultFile(source[1]));
                     try
                     {
                         process.Start();
@@ -962,7 +962,6 @@ namespace imageToPAA
                         // A failed start is logged and the run ends; the state and UI are
                         // restored after the loop.
                         Logger.Log.FatalFormat("{0}: {1}", process.StartInfo.FileName, ex.Message);
-                        enableUI();
                         fileErrorCount++;
                         displayStatus(string.Format("Fail to process {0}", fName), appState.failed);
                         process.Dispose();

@@ -817,7 +817,7 @@ namespace SoundTools
                     process.StartInfo.Arguments = StartInfoArguments;
                     Logger.Log.DebugFormat("process.StartInfo.Arguments {0}", process.StartInfo.Arguments);
                     
-                    DateTime previousResult = hasBeenSucceeded(parameter[1]) ? File.GetLastWriteTimeUtc(getResultFile(parameter[1])) : DateTime.MinValue;
+                    DateTime previousResult = File.GetLastWriteTimeUtc(getResultFile(parameter[1]));
                     bool started = false;
                     try {                        
                         started = process.Start();
