@@ -342,9 +342,9 @@ Module main
     ''' <seealso cref="cleanExplorerExtList(String())"/><seealso cref="cleanExplorerExtList(String)"/>
     Private Function removeType(fileType As String) As AssocResult
         'BI_ prefix is mandatory
-        If Not fileType.ToLower.StartsWith(FileTypePrefix.ToLower) Then
+        If fileType Is Nothing OrElse Not fileType.ToLower.StartsWith(FileTypePrefix.ToLower) Then
             ' Only types with the BI_ prefix (any case) are deleted, so a type name owned by
-            ' another program is left alone.
+            ' another program is left alone, as is an extension that names no type.
             Return AssocResult.Failed
         End If
 
@@ -539,12 +539,13 @@ Module main
         With My.Computer.Registry.ClassesRoot
             For Each p In Prefix
                 For Each t In FileTypes
-                    ' There is no Catch, so a failing delete propagates out of Main and the
-                    ' remaining keys are not tried.
+                    ' A failing delete is printed and the remaining keys are still tried.
                     Try
                         If .OpenSubKey(p + t) IsNot Nothing Then
                             .DeleteSubKeyTree(p + t)
                         End If
+                    Catch ex As Exception
+                        Console.WriteLine(p + t & ": " & ex.Message)
                     Finally
                         .Close()
                     End Try

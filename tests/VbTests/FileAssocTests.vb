@@ -64,12 +64,15 @@ Public Class FileAssocTests
                     Using k = Registry.ClassesRoot.CreateSubKey(pair(1) & "\shell\open\command") : k.SetValue("", "app ""%l""") : End Using
                 Next
                 Registry.ClassesRoot.CreateSubKey("BI.Script").Close()
+                ' An extension that names no type is removed too, and the run goes on past it.
+                Registry.ClassesRoot.CreateSubKey(".sqf").Close()
                 Registry.ClassesRoot.CreateSubKey("BI 3D").Close()
                 Registry.CurrentUser.CreateSubKey(ExplorerExts & ".fsm\OpenWithList").Close()
 
                 RunProgram(Install(dir), dir.Path, "/removeonly")
 
                 Assert.False(KeyExists(Registry.ClassesRoot, ".fsm"))
+                Assert.False(KeyExists(Registry.ClassesRoot, ".sqf"))
                 Assert.False(KeyExists(Registry.ClassesRoot, "BI_FSM"))
                 Assert.False(KeyExists(Registry.CurrentUser, ExplorerExts & ".fsm"))
                 ' Old names of the suite's types go too.
