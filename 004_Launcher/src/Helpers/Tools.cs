@@ -15,8 +15,7 @@ namespace Launcher.Helpers
             internal Installer() : base()
             {
                 FileName = "Installer.exe";
-                // Redirected output turns off shell execute, so ToolProcess builds the full path
-                // from WorkingDir and FileName.
+                // Elevation turns on shell execute, so the output is not redirected.
                 WorkingDir = Path.Combine(Config.ToolsPath, "_Deploy");
                 SingleInstance = true;
                 RedirectStdOut = true;
@@ -292,6 +291,8 @@ namespace Launcher.Helpers
             {
 
                 ProcessStartInfo processStartInfo;
+                // Windows elevates ("runas") only through shell execute, which cannot redirect output.
+                redirectStdOut &= !elevation;
                 // These checks only log warnings; the launch is still attempted.
                 if (CheckBeforeRun)
                 {
