@@ -131,9 +131,9 @@ Public Class Main
 
         ' Object Builder
         Try
-            ' When the viewer value's key is absent, the target choice stays open and _obExists is
-            ' set. Otherwise the choice is locked to the third entry.
-            If Not UserKeyExists(KeyPath & "\" & _settingName) Then
+            ' When Object Builder's settings key exists, the target choice stays open and _obExists
+            ' is set. Otherwise the choice is locked to the third entry.
+            If UserKeyExists(KeyPath) Then
                 lb_applyTo.Enabled = True
                 _obExists = True
             Else

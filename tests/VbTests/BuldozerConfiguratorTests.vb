@@ -22,6 +22,8 @@ Public Class BuldozerConfiguratorTests
             k.SetValue("path", tools)
             k.SetValue("Path", tools)
         End Using
+        ' Object Builder keeps its settings there once installed.
+        Registry.CurrentUser.CreateSubKey(ViewerKey).Close()
         Return tools
     End Function
 
@@ -120,6 +122,23 @@ Public Class BuldozerConfiguratorTests
                 Assert.EndsWith(" -cfg=buldozer.cfg  -disableSteam -worldCfg=Tanoa -dta=A3", viewer)
                 Assert.Equal(tools & "\ObjectBuilder", ReadValue(Registry.CurrentUser, ViewerKey, "\DLL Folder"))
                 Assert.EndsWith("-showScriptErrors  -disableSteam -worldCfg=Tanoa -dta=A3", OptValue(tools, "launchCommand"))
+            Finally
+                CleanRegistry()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoUi_WithoutObjectBuilder_ConfiguresTerrainBuilderOnly()
+        Using dir As New TempDir
+            Try
+                Dim tools = Prepare(dir)
+                Registry.CurrentUser.DeleteSubKeyTree("Software\Bohemia Interactive\Object Builder")
+
+                RunProgram(Path.Combine(BinDir, "BuldozerConfigurator.exe"), Path.Combine(dir.Path, "cwd"), "/NoUI", Path.Combine(dir.Path, "project"))
+
+                Assert.False(KeyExists(Registry.CurrentUser, ViewerKey))
+                Assert.StartsWith("-buldozer -name=Buldozer -window", OptValue(tools, "launchCommand"))
             Finally
                 CleanRegistry()
             End Try
