@@ -936,8 +936,13 @@ namespace imageToPAA
                     fileTable.Items[i].SubItems[0].ForeColor = foregroundProceededNOK;
                 }
 
+                // Without the override option, a file whose result already exists is skipped
+                bool keepResult = !boptOverride && File.Exists(getResultFile(aFile));
+                if (keepResult && fileTable.Items[i].Checked)
+                    displayStatus(string.Format("Skip {0} - The result already exists", fName), appState.busy);
+
                 // Parse the target when the entry is checked
-                if (fileTable.Items[i].Checked && File.Exists(aFile))
+                if (fileTable.Items[i].Checked && File.Exists(aFile) && !keepResult)
                 {
                     sw.Restart();
                     Process process = new Process { StartInfo = tool_process.StartInfo };

@@ -781,7 +781,12 @@ namespace SoundTools
                     fileTable.Items[i].SubItems[0].ForeColor = foregroundProceededNOK;
                 }
 
-                if (fileTable.Items[i].Checked && File.Exists(parameter[1]))
+                // Without the override option, a file whose result already exists is skipped.
+                bool keepResult = !boptOverride && File.Exists(getResultFile(parameter[1]));
+                if (keepResult && fileTable.Items[i].Checked)
+                    displayStatus(string.Format("Skip {0} - The result already exists", parameter[0]), appState.busy);
+
+                if (fileTable.Items[i].Checked && File.Exists(parameter[1]) && !keepResult)
                 {
                     // Flags come first, then the quoted source path. For example, compression
                     // index 0 with stereo gives: -d4 -stereo "C:\in\a.wav".
@@ -916,8 +921,8 @@ namespace SoundTools
 
         /// <summary>
         /// File.Move on .NET Framework throws if the target exists, so an existing result is
-        /// deleted first. This happens whatever optOverride says. The method returns true only if
-        /// the result file exists afterwards.
+        /// deleted first; a file is converted only with optOverride set or without a result yet.
+        /// The method returns true only if the result file exists afterwards.
         /// </summary>
         public Boolean moveConvertedFile(string source)
         {

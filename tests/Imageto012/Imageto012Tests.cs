@@ -161,6 +161,10 @@ namespace Tests.Imageto012
                 form.AddFile(source);
                 form.AddFile(skipped);
                 Table(form).Items[1].Checked = false;
+                // Without the override option an existing result stays as it is.
+                form.AddFile(program.Image("wall_co.png", 4, 4));
+                File.WriteAllText(Path.Combine(dest, "wall_co.paa"), "old");
+                Get<CheckBox>(form, "optOverride").Checked = false;
                 Get<CheckBox>(form, "optDest").Checked = true;
                 Get<TextBox>(form, "optDestDir").Text = dest;
                 Pump(300);
@@ -173,6 +177,7 @@ namespace Tests.Imageto012
                 Assert.StartsWith("PAA stand-in rock_co.png", File.ReadAllText(Path.Combine(dest, "rock_co.paa")));
                 Assert.False(File.Exists(Path.ChangeExtension(source, ".paa")));
                 Assert.False(File.Exists(Path.Combine(dest, "skip_co.paa")));
+                Assert.Equal("old", File.ReadAllText(Path.Combine(dest, "wall_co.paa")));
                 Assert.Equal(formMain.foregroundProceededOK, Table(form).Items[0].SubItems[0].ForeColor);
                 Assert.False(Table(form).Items[0].Checked);
                 Assert.Equal("1 file(s) converted successfully", Get<Label>(form, "textStatus").Text);

@@ -205,8 +205,11 @@ namespace SoundTools019
         {
             var dest = Directory.CreateDirectory(Path.Combine(dir, "out")).FullName;
             var form = NewForm();
-            Drop(form, Wav("a.wav", 1), Wav("b.wav", 2), Wav("skip.wav", 1));
+            Drop(form, Wav("a.wav", 1), Wav("b.wav", 2), Wav("skip.wav", 1), Wav("kept.wav", 1));
             Row(form, "skip").Checked = false;
+            // Without the override option an existing result stays as it is.
+            File.WriteAllText(Path.Combine(dest, "kept.wss"), "old");
+            Field<CheckBox>(form, "optOverride").Checked = false;
             Field<ComboBox>(form, "optCompression").SelectedIndex = 1;
             Field<CheckBox>(form, "optStereo").Checked = true;
             Field<TextBox>(form, "optDestDir").Text = dest;
@@ -219,6 +222,7 @@ namespace SoundTools019
             Assert.True(File.Exists(Path.Combine(dest, "a.wss")));
             Assert.False(File.Exists(Path.Combine(dir, "a.wss")));
             Assert.False(File.Exists(Path.Combine(dest, "skip.wss")));
+            Assert.Equal("old", File.ReadAllText(Path.Combine(dest, "kept.wss")));
             Assert.Equal(Color.DarkGreen, Row(form, "a").SubItems[0].ForeColor);
             Assert.False(Row(form, "a").Checked);
             Assert.Equal("Process files", Field<Button>(form, "btnValidate").Text.Replace("&", ""));
