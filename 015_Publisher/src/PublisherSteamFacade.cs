@@ -157,7 +157,8 @@ namespace Publisher
             // attributed to more than one caller.
             if (_createItemTcs != null) throw new InvalidOperationException();
 
-            _createItemTcs = new TaskCompletionSource<ulong>();
+            // The awaiting code resumes apart from the handler, once it has cleared the field.
+            _createItemTcs = new TaskCompletionSource<ulong>(TaskCreationOptions.RunContinuationsAsynchronously);
 
             _steamApi.Do(t => t.Publisher.CreateItem());
 

@@ -152,6 +152,12 @@ namespace Tests.Publisher014
                 // Closing the progress window asks during the upload, not after it.
                 Assert.Equal(new[] { true, false }, _ui.Publishing.Skip(_ui.Publishing.Count - 2));
                 Assert.True(ui.WaitFor(() => vm.Items.Single() != published && vm.Items.Single().Description == "Second", TimeSpan.FromSeconds(10)));
+                // Code that awaits a new item may at once ask for another.
+                async System.Threading.Tasks.Task<ulong> TwoItems() { await facade.CreateItemAsync(); return await facade.CreateItemAsync(); }
+                System.Threading.Tasks.Task<ulong> two = null;
+                Assert.True(ui.Run(() => two = TwoItems(), TimeSpan.FromSeconds(10)));
+                Assert.True(ui.WaitFor(() => two.IsCompleted, TimeSpan.FromSeconds(10)));
+                Assert.NotEqual(id, two.Result);
                 facade.Shutdown();
             }
             finally
