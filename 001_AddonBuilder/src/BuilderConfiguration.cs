@@ -174,6 +174,7 @@ namespace AddonBuilder
             
             // If the author equals the current user's nick, the numeric user id is stored instead
             // of the name.
+            _steamUserData = new SteamUserData { UserId = Steam.SteamHelper.Instance().UserSteamId, UserNick = Steam.SteamHelper.Instance().UserNick };
             Author = _steamUserData != null && settings.Author == _steamUserData.UserNick ? _steamUserData.UserId.ToString("D") : settings.Author;
             Dependency = settings.DependencyValue;
             ExcludeListFilename = settings.ExcludeFilePath;

@@ -52,6 +52,9 @@ namespace Tests.AddonBuilder001Window {
 
             Assert.Equal("Me", probe.StartUp(authorDefault: true, author: "Me", binarize: "")[5]);
             Assert.Equal("", probe.StartUp(authorDefault: false, author: "", binarize: "")[5]);
+            // A build from these settings names the Steam user by the user's id.
+            var author = probe.BuiltAuthor(root);
+            Assert.True(ulong.TryParse(author, out _), author);
         }
 
         [Fact]
@@ -131,6 +134,12 @@ namespace Tests.AddonBuilder001Window {
             NewViewModel().UpdateSettingsWithDefaults();
             return new[] { settings.BinarizeExePath, settings.CfgConvertExePath, settings.FilebankExePath,
                            settings.DssignfileExePath, settings.TempDir, settings.Author };
+        }
+
+        public string BuiltAuthor(string source) {
+            StartUp(authorDefault: true, author: "", binarize: "");
+            Settings.Default.SourceDir = Settings.Default.DestDir = source;
+            return new BuilderConfiguration(Settings.Default, (cfgName, newName) => newName).Author;
         }
 
         public string[] Loaded(string source, string destination) {
