@@ -937,8 +937,8 @@ namespace imageToPAA
                 }
 
                 // Without the override option, a file whose result already exists is skipped
-                bool keepResult = !boptOverride && File.Exists(getResultFile(aFile));
-                if (keepResult && fileTable.Items[i].Checked)
+                bool keepResult = fileTable.Items[i].Checked && !boptOverride && File.Exists(getResultFile(aFile));
+                if (keepResult)
                     displayStatus(string.Format("Skip {0} - The result already exists", fName), appState.busy);
 
                 // Parse the target when the entry is checked

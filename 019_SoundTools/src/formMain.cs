@@ -782,8 +782,8 @@ namespace SoundTools
                 }
 
                 // Without the override option, a file whose result already exists is skipped.
-                bool keepResult = !boptOverride && File.Exists(getResultFile(parameter[1]));
-                if (keepResult && fileTable.Items[i].Checked)
+                bool keepResult = fileTable.Items[i].Checked && !boptOverride && File.Exists(getResultFile(parameter[1]));
+                if (keepResult)
                     displayStatus(string.Format("Skip {0} - The result already exists", parameter[0]), appState.busy);
 
                 if (fileTable.Items[i].Checked && File.Exists(parameter[1]) && !keepResult)
